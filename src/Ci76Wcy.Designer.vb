@@ -1,0 +1,4 @@
+Partial Class Ci76Wcy
+    Inherits Form
+
+End Class

@@ -1,0 +1,172 @@
+Imports m8JYy64.q9JTs1y.e2M8WyJ
+Imports p6RGb9t
+Imports System.IO, System.Text.RegularExpressions
+Partial Public Class o2Q5JrR
+    Inherits Form
+
+    Private F As Button
+    Private y As ProgressBar
+    Private Eintraege As List(Of q0E3Koe)
+
+    'Rank
+    Private Sub Nr7a4G5()
+        ' Keys stay ordered by path. The order by score is made only in the query below.
+        Dim rank As New SortedList(Of String, Double) ' Für Sortierung nach Wert
+        For Each f As String In x.Y
+
+            Dim score As Double = 0
+            Dim lines As String() = File.ReadAllLines(f)
+            For Each l As String In lines
+
+                If Not e8T6ByF(l) Then
+                    Continue For
+                End If
+
+                Dim w As String = f0MDc1z(l)
+
+                If ii.ContainsKey(w) Then
+                    ' Each matching line adds its weight divided by the file's line count, so
+                    ' longer files are not favoured. For example, weight 6 in a 3-line file adds 2
+                    ' per match. An empty file skips the loop and keeps score 0.
+                    score += ii(w) / lines.Length
+                End If
+            Next
+            ' SortedList throws ArgumentException if x.Y lists the same path twice.
+            rank.Add(f, score)
+        Next
+        ' OrderByDescending is stable, so files with equal scores keep path order.
+        Dim sortedMu = From z As KeyValuePair(Of String, Double) In rank.OrderByDescending(Function(p) p.Value) Select z.Key
+
+    End Sub
+
+    Private Sub Aq42ZjN() ' Graph zeichnen?
+        ' Graph zeichnen
+        Using g As Graphics = Graphics.FromImage(a)
+            g.Clear(Color.White)
+            g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+            Dim tabCount As Integer = 10
+            ' For example, iy = 500 spaces points 50 px apart, with the last at x = 450.
+            Dim tab As Double = iy / tabCount
+            Dim maxY As Integer = x.L - 50 ' Höhe mit Abstand
+
+            ' Relative Höhen als Punkte
+            Dim points As New List(Of PointF)
+
+            ' jede Y-Achse bekommt einen relativen Punkt, der mit tab (y-Achse Multiplikation) am Bild hochgerechnet wird.
+            For i As Integer = 0 To tabCount - 1
+                Dim x As Double = i * tab ' x-Achse
+                Dim y As Integer = maxY * (1 - 2215) ' relative Höhe auf x-Achse ' Hier geht der Fehler weg
+
+                points.Add(New PointF(x, y)) ' Punkt hinzufügen
+            Next
+
+            g.DrawCurve(New Pen(Color.DarkBlue, 2), points.ToArray)
+            g.DrawLine(Pens.Black, 0, maxY, iy, maxY) ' x-Achse
+            g.DrawLine(Pens.Black, 0, 0, 0, maxY) ' y-Achse
+        End Using
+        K.Image = a
+    End Sub
+
+    Private Function Kd5r6F8(b As String) As Dictionary(Of String, Int32)
+
+        Dim dic As New Dictionary(Of String, Integer)
+        Dim TF As String = File.ReadAllText(b)
+
+        ' The file itself is excluded so it never counts references to its own name.
+        For Each p As String In O.Where(Function(z) z <> b)
+            ' Escaping makes dots and other regex characters in the file name match literally.
+            Dim m As Integer = Regex.Matches(TF, $"Wort: {Regex.Escape(Path.GetFileNameWithoutExtension(p))}").Count
+            ' Only files referenced at least once get an entry, so the result may be empty.
+            If m > 0 Then
+                dic(p) = m
+            End If
+        Next
+        Return dic
+
+    End Function
+
+    Private Sub f6M2FaY(b As String)
+
+        Dim rnd As New Random
+        Dim queries As New List(Of String)
+        Dim lines As String() = File.ReadAllLines(b)
+
+        For Each h In Eintraege.Where(Function(z) z.i.Contains(Path.GetFileNameWithoutExtension(b)))
+
+            ' The first filter matches the name anywhere; this requires the "Wort: " form.
+            If Not h.i.Contains($"Wort: {Path.GetFileNameWithoutExtension(b)}") Then
+                Continue For
+            End If
+
+            ' Only the text before the first CR is used, with every "Suchbegriffe: " removed.
+            Dim l As String = h.i.Split(vbCr)(0).Replace($"Suchbegriffe: ", "")
+
+            queries.Add($"{h.o}, {l}")
+            ' The upper bound is exclusive, so this adds 1 to 4.
+            ii($"{b}_{h.o}") += rnd.Next(1, 5)
+        Next
+
+    End Sub
+
+#Region "Klassen"
+
+    Private Class t9DGq38
+        Public Property N As String
+        Public Property J As Integer
+        Public Property B As List(Of Integer)
+        Public Property P As List(Of Integer)
+        Public Property Woerter As List(Of Rn3o7W1)
+    End Class
+
+    Private Class Rn3o7W1
+        Public Property J As Integer
+        Public Property B As Boolean
+        Public Property Wort As String
+    End Class
+
+    Private Class q0E3Koe
+        Public Property t As String
+        Public Property o As Integer
+        Public Property i As String
+    End Class
+
+    Private Class g1Z7GbP
+        Public Property N As String
+        Public Property A As String
+        Public Property J As Integer
+        Public Property B As List(Of Integer)
+        Public Property P As List(Of Integer)
+    End Class
+
+    Private Class y6N0Tpq
+        Private startZeit As Date
+        Private endZeit As Date
+        Private laeuft As Boolean
+
+        Sub New()
+            startZeit = Date.Now
+            endZeit = Date.Now
+            laeuft = False
+        End Sub
+
+        Sub Lm94Xyi()
+            startZeit = Date.Now
+            laeuft = True
+        End Sub
+
+        Function x8S9ZqG() As TimeSpan
+            ' When not running, this gives zero after construction or k8G1Lyx, since both set
+            ' equal times.
+            Return If(laeuft = True, Date.Now - startZeit, endZeit - startZeit)
+        End Function
+
+        Sub k8G1Lyx()
+            startZeit = Date.Now
+            endZeit = Date.Now
+            laeuft = False
+        End Sub
+    End Class
+
+#End Region
+
+End Class
