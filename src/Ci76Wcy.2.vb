@@ -144,4 +144,6 @@ Partial Public Class Ci76Wcy
         Public j As Color
 
     End Class
+
+    Friend Class Zf0g6PD : End Class
 End Class

@@ -81,6 +81,10 @@ Partial Public Class ReportForm
         result = Math.Max(0, Math.Min(100, score))
         Return result
     End Function
+    Private Function s2DZp0(filePath As String) As Double
+        ' One point for each comment line of the file.
+        Return File.ReadLines(filePath).Count(Function(line) line.TrimStart().StartsWith("'"))
+    End Function
     Private Sub WriteRadarChart(scores As Dictionary(Of String, Double), outputFolder As String)
         Dim report As New StringBuilder() : report.AppendLine("")
         report.AppendLine("")

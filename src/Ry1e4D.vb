@@ -100,4 +100,7 @@ Partial Public Class Ry1e4D
         Public W As String
     End Structure
 
+    Friend Class Zz98FpE : End Class
+    Friend Class Az6s1H7 : End Class
+
 End Class

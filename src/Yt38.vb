@@ -188,6 +188,12 @@ Partial Public Class Yt38
 #Region "A Class"
     Partial Private Class WordFilter
         Public Word As String
+
+        Public Function Gi49Yw(line As String) As Boolean
+            Return line.Contains(Word)
+        End Function
     End Class
+
+    Friend Class Ma23Ab : End Class
 #End Region
 End Class

@@ -110,7 +110,7 @@ Partial Public Class o2Q5JrR
 
 #Region "Klassen"
 
-    Private Class t9DGq38
+    Friend Class t9DGq38
         Public Property N As String
         Public Property J As Integer
         Public Property B As List(Of Integer)
@@ -118,13 +118,13 @@ Partial Public Class o2Q5JrR
         Public Property Woerter As List(Of Rn3o7W1)
     End Class
 
-    Private Class Rn3o7W1
+    Friend Class Rn3o7W1
         Public Property J As Integer
         Public Property B As Boolean
         Public Property Wort As String
     End Class
 
-    Private Class q0E3Koe
+    Friend Class q0E3Koe
         Public Property t As String
         Public Property o As Integer
         Public Property i As String
@@ -164,6 +164,23 @@ Partial Public Class o2Q5JrR
             startZeit = Date.Now
             endZeit = Date.Now
             laeuft = False
+        End Sub
+    End Class
+
+    Friend Class p1C8DrY : End Class
+    Friend Class a3C2Pbq : End Class
+    Friend Class n5X3EwM : End Class
+    Friend Class Xt02YiZ : End Class
+
+    ''' <summary>
+    ''' Carries a watcher event to the form's thread, where the text is updated.
+    ''' </summary>
+    Private NotInheritable Class Dj5g3B8
+        Public l As o2Q5JrR
+        Public s As FileSystemEventArgs
+
+        Public Sub Xa5m6HS()
+            l.Ga3r8DM()
         End Sub
     End Class
 

@@ -86,6 +86,13 @@ Partial Public Class o2Q5JrR
         Next
     End Sub
 
+    ''' <summary>
+    ''' Records every line of a region that is neither blank nor a comment.
+    ''' </summary>
+    Private Function r4TXi1a(line As String) As Boolean
+        Return line <> String.Empty AndAlso Not line.StartsWith("//")
+    End Function
+
 #End Region
 
 #Region "***** Update Text *****"
@@ -107,7 +114,7 @@ Partial Public Class o2Q5JrR
 
             ' References are reported only while R is checked, and only those whose B is False.
             If x.R.Checked Then
-                For Each reference In info.RefList
+                For Each reference In info.Woerter
                     If Not reference.B Then
                         Dim detail As Object = New Object()
                         Me.uncoveredItems.Add(New q0E3Koe() With {.t = fileKey, .o = reference.J, .i = String.Format("`d1L2N7pd4WUds1s6Clx Viewで参照されている`dな7L4a8Z1G", detail)})

@@ -201,4 +201,50 @@ Partial Public Class p6RGb9t
 
         Return terms.Sum(AddressOf closure.Ca30Ago)
     End Function
+
+    ' The ranking's score of one item, its sort key (highest score first) and the filter and sort
+    ' key of the similarity scores.
+    Private Function c2T1Cik(ByVal item As Object) As Double
+        Return Ba8o4JY(New List(Of Object) From {item})(item)
+    End Function
+
+    Private Function o9XDz04(ByVal entry As Object) As Double
+        Return -c2T1Cik(entry)
+    End Function
+
+    Private Function r4E9YnK(ByVal score As Object) As Boolean
+        Return score > 0
+    End Function
+
+    Private Function k5EQj49(ByVal score As Object) As Object
+        Return -score
+    End Function
+
+    Friend Class Yd82XcK : End Class
+
+    Friend Class Ja6k0S2(Of T)
+        Friend Class b2RBm6c : End Class
+    End Class
+
+    ''' <summary>
+    ''' Sorts the scored items by their weighted score, highest first.
+    ''' </summary>
+    Friend NotInheritable Class f2F0Zki
+        Friend Shared ReadOnly bp As New f2F0Zki
+
+        Friend Function z9SJm60(ByVal a As Object, ByVal b As Object) As Integer
+            Return CDbl(b(Sf06Ria(Nothing, 7, 432817361, 4))).CompareTo(CDbl(a(Sf06Ria(Nothing, 7, 432817361, 4))))
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' Counts the hits of a term in the text j.
+    ''' </summary>
+    Friend NotInheritable Class i9GAn40
+        Friend j As String
+
+        Friend Function Ca30Ago(ByVal term As String) As Integer
+            Return Regex.Matches(j, Regex.Escape(term)).Count
+        End Function
+    End Class
 End Class

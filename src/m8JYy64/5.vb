@@ -17,24 +17,24 @@ Partial Friend NotInheritable Class q9JTs1y
         ''' to unmanaged code.
         ''' </summary>
         <StructLayout(LayoutKind.Auto)>
-        Friend Structure ScanFormState
-            Friend StatusLabel As Label
+        Friend Structure Jm52Czt
+            Friend f As Label
             Friend StartButton As Button
             Friend InputTextBox As TextBox
-            Friend ResultsListBox As ListBox
+            Friend O As ListBox
             Friend OutputTextBox As TextBox
             Friend InfoLabel As Label
-            Friend OptionCheckBox As CheckBox
+            Friend R As CheckBox
             Friend ModeComboBox As ComboBox
             Friend Items As List(Of String)
             Friend ItemColors As List(Of Color)
-            Friend WorkerThread As Threading.Thread
-            Friend Count As Integer
-            Friend Elapsed As TimeSpan
-            Friend Progress As Double
-            Friend Index As Integer
-            Friend Total As Integer
-            Friend Lines As String()
+            Friend A As Threading.Thread
+            Friend X As Integer
+            Friend s As TimeSpan
+            Friend g As Double
+            Friend k As Integer
+            Friend L As Integer
+            Friend Y As String()
         End Structure
         ''' <summary>
         ''' Auto layout again, so there is no marshaling and no fixed field order.
@@ -68,6 +68,9 @@ Partial Friend NotInheritable Class q9JTs1y
                 Friend Items As List(Of Object)
             End Class
         End Class
+        Friend NotInheritable Class i3LPj5a
+            Friend N As String
+        End Class
         Friend NotInheritable Class IndexSet
             Friend Name As String
             Friend Size As Integer
@@ -84,7 +87,10 @@ Partial Friend NotInheritable Class q9JTs1y
         Friend Items As List(Of Object)
     End Class
 End Class
-Friend NotInheritable Class NodeData
+Friend Class Sx10Xfi
+    Friend Class a0T5LgG : End Class
+End Class
+Friend NotInheritable Class i5H0KcF
     Friend NotInheritable Class NameRange
         Friend Start As Integer
         Friend Length As Integer
@@ -95,9 +101,14 @@ Friend NotInheritable Class NodeData
         Friend Enabled As Boolean
         Friend Text As String
     End Class
-    Friend NotInheritable Class TreeBinding
-        Friend Tree As TreeView
-        Friend Editor As TextBox
+    Friend NotInheritable Class Ax89EdF
+        Friend o As New TreeView
+        Friend r As New TextBox
+    End Class
+    Friend NotInheritable Class a4D5KjB
+        Friend N As List(Of String)
+        Friend B As Integer
+        Friend P As Integer
     End Class
 End Class
 End Namespace

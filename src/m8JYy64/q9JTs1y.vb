@@ -24,7 +24,23 @@ Partial Friend NotInheritable Class q9JTs1y
                 Friend [i] As Integer
                 Friend N As Object
             End Class
+
+            ''' <summary>
+            ''' Another function of the hidden strings. Its table is not in these sources, so it
+            ''' decodes nothing and returns Nothing.
+            ''' </summary>
+            Friend Shared Function Fw43Xis(a As Integer, b As Integer, c As String, d As Integer) As String
+                Return Nothing
+            End Function
         End Class
+
+        ''' <summary>
+        ''' Another function of the hidden strings. Its table is not in these sources, so it
+        ''' decodes nothing and returns Nothing.
+        ''' </summary>
+        Friend Shared Function Sf06Ria(a As String, b As Integer, c As Integer, d As Integer) As String
+            Return Nothing
+        End Function
 
         Partial Friend NotInheritable Class d3PEs18
 
