@@ -146,4 +146,13 @@ Partial Public Class Ci76Wcy
     End Class
 
     Friend Class Zf0g6PD : End Class
+
+    ''' <summary>
+    ''' The vector helper of the render context, bound late as N. The render loop reads its Origin.
+    ''' </summary>
+    Public Class VectorMath
+
+        Public ReadOnly Origin As Numerics.Vector3 = Numerics.Vector3.Zero
+
+    End Class
 End Class

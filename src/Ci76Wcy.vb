@@ -18,6 +18,7 @@ Public Class Ci76Wcy
         _renderContext.G = New Color(Width, Height) {}
         ' This sets the degree of parallelism used by ProcessParallel.
         _renderContext.i = Environment.ProcessorCount
+        _renderContext.N = New VectorMath()
     End Sub
 
 #End Region
