@@ -880,7 +880,8 @@ Public Class c1B6
             Next
         Next
 
-        Return lengths.Max()
+        ' Each length leaves out numbers(i) itself, so the run is one longer.
+        Return lengths.Max() + 1
     End Function
 
     Public Function Knapsack(ByVal weights As List(Of Integer), ByVal values As List(Of Integer), ByVal capacity As Integer) As Integer
