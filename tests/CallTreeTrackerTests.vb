@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-
 Public Class CallTreeTrackerTests
 
     Private Shared ReadOnly Space As String = GetType(CallTreeTracker).Namespace
