@@ -906,6 +906,9 @@ Public Class CallTreeTracker
     Public Sub WriteConsoleLog()
         Dim lines As New List(Of String)
         Console.WriteLine($"🔴 console log !")
+        For Each item As TreeItem In roots
+            CollectSaveMessages(item, lines)
+        Next
         For Each line As String In lines
             Console.WriteLine(line)
         Next

@@ -33,15 +33,26 @@ Public Class CallTreeTrackerTests
         tracker.VisitAll(AddressOf visits.Add)
         Assert.Equal({$"Name: {Space}, Desc: {Full}", $"Name: {Full}, Desc: {Space}", $"Name: {Space}, Desc: {Full}",
                       $"Children {Space}", $"Children {Full}", $"Children {Space}"}, visits)
+        ' About four items in nine get a save line; with 40 roots some do.
+        Dim many As New CallTreeTracker()
+        For i = 1 To 40
+            many.AddSampleItem()
+            many.CloseCurrentItem()
+        Next
         Dim original = Console.Out
         Dim log As New StringWriter()
         Console.SetOut(log)
         Try
-            tracker.WriteConsoleLog()
+            many.WriteConsoleLog()
         Finally
             Console.SetOut(original)
         End Try
-        Assert.Equal("🔴 console log !" & Environment.NewLine, log.ToString())
+        Dim logged = Lines(log.ToString()).Where(Function(line) line <> "").ToArray()
+        Assert.Equal("🔴 console log !", logged(0))
+        Assert.InRange(logged.Length, 2, 41)
+        For Each line In logged.Skip(1)
+            Assert.Matches($"^Save: .+ : {Text.RegularExpressions.Regex.Escape(Space)}$", line)
+        Next
     End Sub
 
     <Fact>
