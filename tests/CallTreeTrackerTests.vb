@@ -51,7 +51,7 @@ Public Class CallTreeTrackerTests
         Assert.Equal("🔴 console log !", logged(0))
         Assert.InRange(logged.Length, 2, 41)
         For Each line In logged.Skip(1)
-            Assert.Matches($"^Save: .+ : {Text.RegularExpressions.Regex.Escape(Space)}$", line)
+            Assert.Matches($"^Save: .+ : {Space}$", line)
         Next
     End Sub
 
