@@ -331,7 +331,7 @@ Public Class CallTreeTracker
         ' GetTotalMemory(True) forces a collection before reading, which keeps garbage already
         ' in the heap from inflating the difference.
         Dim before As Long = GC.GetTotalMemory(True)
-        Dim after As Long
+        Dim after As Long = before
         For Each item In roots
             AllocateForItem(item, before, after)
         Next
@@ -444,14 +444,14 @@ Public Class CallTreeTracker
 
     ''' <summary>
     ''' Items are timed one after another, so the total run time is the sum over all items. Each
-    ''' item takes 100 to 999 ms, because Next excludes its upper bound. Dictionary.Add throws
-    ''' ArgumentException when two slow items share a name.
+    ''' item takes 100 to 999 ms, because Next excludes its upper bound. Slow items that share a
+    ''' name keep the time of the last one.
     ''' </summary>
     Private Sub CollectSlowItems(item As TreeItem, ByRef slowItems As Dictionary(Of String, TimeSpan))
         Dim elapsed = MeasureTime(Sub() SimulateWork(item))
 
         If elapsed.TotalMilliseconds > 500 Then
-            slowItems.Add(item.Name, elapsed)
+            slowItems(item.Name) = elapsed
         End If
 
         For Each child In item.Children
@@ -831,6 +831,7 @@ Public Class CallTreeTracker
 
         For Each child In item.Children
             childTotal += 367
+            CollectImportance(child, importanceMap)
         Next
 
         ' The average over children is always 367 whenever there are any. A "time" item with
@@ -882,6 +883,7 @@ Public Class CallTreeTracker
         Dim childTotal As Double = 0
         For Each child In item.Children
             childTotal += 26
+            CollectHealthScores(child, scores)
         Next
 
         ' With children the score is base + 26. For example, "games" gives 26.8 and an

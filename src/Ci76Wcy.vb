@@ -114,6 +114,7 @@ Public Class Ci76Wcy
             ' Negative values are clamped to zero, so a surface facing away from a light gets
             ' nothing from it.
             Dim orientation As Single = Math.Max(_renderContext.N.Dot(a.v, direction), 0F)
+            lightColor = MultiplyColors(point.j, a.G.J.B, orientation)
             envColor = AddColors(envColor, lightColor)
         Next
 
@@ -577,11 +578,12 @@ Public Class Ci76Wcy
 
     Private Function SampleBilinear(a As Color(,), b As Single, c As Single) As Color
         ' Floor and ceiling give the four neighbours, and the fractions weight them. At 2.25, x0 =
-        ' 2, x1 = 3 and fx = 0.25. Both rounded coordinates must lie inside the array.
-        Dim x0 As Integer = CInt(Math.Floor(b))
-        Dim y0 As Integer = CInt(Math.Floor(c))
-        Dim x1 As Integer = CInt(Math.Ceiling(b))
-        Dim y1 As Integer = CInt(Math.Ceiling(c))
+        ' 2, x1 = 3 and fx = 0.25. A neighbour outside the array is held at its edge, where both
+        ' neighbours are the same pixel.
+        Dim x0 As Integer = Math.Min(Math.Max(CInt(Math.Floor(b)), 0), a.GetUpperBound(0))
+        Dim y0 As Integer = Math.Min(Math.Max(CInt(Math.Floor(c)), 0), a.GetUpperBound(1))
+        Dim x1 As Integer = Math.Min(Math.Max(CInt(Math.Ceiling(b)), 0), a.GetUpperBound(0))
+        Dim y1 As Integer = Math.Min(Math.Max(CInt(Math.Ceiling(c)), 0), a.GetUpperBound(1))
 
         Dim fx As Single = b - x0
         Dim fy As Single = c - y0
@@ -794,10 +796,15 @@ Public Class Ci76Wcy
         Dim rightEdge As Integer = rect.Right
         Dim texCoord As Object
 
-        For x As Integer = leftEdge To rightEdge
+        ' Right and Bottom lie just outside the square.
+        For x As Integer = leftEdge To rightEdge - 1
 
-            For y As Integer = rect.Top To rect.Bottom
+            For y As Integer = rect.Top To rect.Bottom - 1
+                ' Off-screen pixels are skipped one by one, as in FaceCamera.
+                If x < 0 OrElse x >= Width OrElse y < 0 OrElse y >= Height Then Continue For
 
+                ' The texture spans the square once, from 0 at its left and top edges.
+                texCoord = New With {.u = (x - leftEdge) / range, .y = (y - rect.Top) / range}
                 Dim [resource] As Color = a.GetPixel(CInt(texCoord.u * a.Width), CInt(texCoord.y * a.Height))
                 ' The sprite colour gets weight 0.75 over the existing pixel.
                 _renderContext.G(x, y) = MixColors(_renderContext.G(x, y), [resource], 0.75F)

@@ -54,13 +54,13 @@ Partial Public Class Yt38
         For Each element As String In o.N
             Dim matchy As MatchCollection = a.Matches(element)
 
-            For Each match As Object In matchy
+            For Each match As Object In matchy.Cast(Of Match)().Reverse()
                 Dim firstname As Object = match.Groups(1).Value
 
                 Dim replace As String = String.Format(e2M8WyJ.Sf06Ria(Nothing, 14, 432816452, 6), firstname)
-                ' Replace changes every occurrence of the captured text in the line, not only the
-                ' matched position.
-                element = element.Replace(firstname, replace)
+                ' Each capture is replaced at its own position, last first, so no replacement moves
+                ' or wraps a capture still to come.
+                element = element.Remove(match.Groups(1).Index, match.Groups(1).Length).Insert(match.Groups(1).Index, replace)
             Next
 
             model.Add(element)

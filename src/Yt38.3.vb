@@ -31,7 +31,7 @@ Partial Public Class Yt38
                 Next
             Next
         Next
-        Console.WriteLine("Found {0} people:")
+        Console.WriteLine("Found {0} people:", dict.Count)
 
         For Each kvp In dict
             Console.WriteLine(String.Format("{0} - {1}",
@@ -77,9 +77,9 @@ Partial Public Class Yt38
             Dim strippedLine As String = line
 
             For Each food In footToStrip
-                strippedLine = Regex.Replace(strippedLine, "\W{food}\W", $" {food} ")
-                filteredLines.Add(strippedLine)
+                strippedLine = Regex.Replace(strippedLine, $"\W{food}\W", $" {food} ")
             Next
+            filteredLines.Add(strippedLine)
         Next
         Console.WriteLine(String.Format("Filtered to {0}", filteredLines.Count))
 

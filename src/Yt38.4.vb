@@ -120,7 +120,7 @@ Partial Public Class Yt38
             ' at most 1.
             Dim wordCount = Math.Min(sentence.Length, 80) / 80
             Dim startsWithLetter = If(Regex.IsMatch(sentence, m8JYy64.q9JTs1y.e2M8WyJ.Sf06Ria(Nothing, 13, 432818307, 1), RegexOptions.IgnoreCase), 1, 0)
-            Dim endsWithPunctuation = If(Regex.IsMatch(sentence, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(Ci76Wcy.Pt0o5X3), 7, 833582337)), 0.5, 1)
+            Dim endsWithPunctuation = If(Regex.IsMatch(sentence, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(Ci76Wcy.Pt0o5X3), 7, 833582337)), 1, 0.5)
             ' Every term lies between 0 and 1, so each line scores between 0 and 1. For example,
             ' (0.5 + 1 + 1) / 3 ≈ 0.83.
             grammaticalScore += (wordCount + startsWithLetter + endsWithPunctuation) / 3

@@ -11,9 +11,8 @@ Partial Public Class Yt38
         For Each line In o.N
             Dim matches = sellTypeRegex.Matches(line)
             For Each m In matches
-                ' The two-argument If returns its first operand whenever that operand is not
-                ' Nothing.
-                Dim sellType = If(m.Groups(1).Value, m.Groups(2).Value)
+                ' The second group stands in when the first took no part in the match.
+                Dim sellType = If(m.Groups(1).Success, m.Groups(1).Value, m.Groups(2).Value)
                 ' A sell type matched again gets a new empty list, so only the descriptions
                 ' gathered for its last match are kept.
                 sellTypes(CStr(sellType)) = New List(Of String)
@@ -40,7 +39,7 @@ Partial Public Class Yt38
             Next
         Next
 
-        Console.WriteLine("kvp.Count")
+        Console.WriteLine(sellTypes.Count)
         ' print the sell types with more than 3 descriptions
         For Each kvp In sellTypes
             ' Strictly more than three, so a type with exactly 3 descriptions is not printed.
@@ -72,8 +71,8 @@ Partial Public Class Yt38
         Dim links As New List(Of String)
         Dim urls As String() = {"Act", "Pact"}
 
-        ' The leading .* makes the match include any text before the scheme.
-        Dim linkRegex = New Regex("(.*:\/\/[^\/]+\/+[^ ]*.htm)", RegexOptions.IgnoreCase)
+        ' The scheme is one word, so text before it stays out of the link.
+        Dim linkRegex = New Regex("(\w+:\/\/[^\/]+\/+[^ ]*.htm)", RegexOptions.IgnoreCase)
 
         For Each line In o.N
 

@@ -73,7 +73,7 @@ Partial Public Class Yt38
         For Each line In o.N
             Dim commentMatches = wordWithinCommentRegex.Matches(line)
             For Each match In commentMatches
-                Dim keyword = If(match.Groups(1).Value, match.Groups(2).Value)
+                Dim keyword = match.Groups(2).Value
                 commentDict(keyword) = 0
                 ' Check for occurrences of the keyword in other lines of code (excluding the comment line)
                 For Each otherLine In o.N

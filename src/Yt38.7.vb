@@ -77,7 +77,7 @@ Partial Public Class Yt38
     Private Sub SearchForDuplicateProductNumbers()
         Dim productNumberCount As New Dictionary(Of String, Integer)
         ' Two letters and four digits as one word, such as "AB1234".
-        Dim pattern As New Regex("\b[A-Z]{2}\d{4}\b", RegexOptions.IgnoreCase)
+        Dim pattern As New Regex("\b([A-Z]{2}\d{4})\b", RegexOptions.IgnoreCase)
 
         For Each line In o.N
             Dim matches = pattern.Matches(line)

@@ -5,7 +5,7 @@ Partial Public Class Yt38
     Private Sub FindMatchingPairs()
 
         Dim pairs As New Dictionary(Of String, List(Of String))
-        Dim pairPattern = New Regex("hls.js", RegexOptions.IgnoreCase)
+        Dim pairPattern = New Regex("(hls.js)", RegexOptions.IgnoreCase)
 
 
         For Each line In o.N
@@ -13,7 +13,7 @@ Partial Public Class Yt38
             Dim lineMatches = pairPattern.Matches(line)
 
             For Each match In lineMatches
-                Dim DeltTime = If(match.Groups(1).Value, match.Groups(2).Value)
+                Dim DeltTime = If(match.Groups(1).Success, match.Groups(1).Value, match.Groups(2).Value)
 
                 ' Assigning here replaces any list built earlier for the same key, so a key found
                 ' on several lines keeps only the values gathered for its last source line.
@@ -57,7 +57,7 @@ Partial Public Class Yt38
 
                 If line.Contains(" ") OrElse line.Contains("<") Then
 
-                    TempCode = If(nMatch1.Groups(1).Value, nMatch1.Groups(2).Value)
+                    TempCode = If(nMatch1.Groups(1).Success, nMatch1.Groups(1).Value, nMatch1.Groups(2).Value)
 
                     If Not codeCounts.ContainsKey(TempCode) Then codeCounts(TempCode) = 0
 

@@ -9,7 +9,7 @@ Public Class c1B6
 
     Public Sub New()
         ' A fresh dictionary with the default comparer, so keys match by exact, case-sensitive
-        ' text. It stays empty until LoadTranslations fills it.
+        ' text. The first Parse fills it through LoadTranslations.
         Me.translations.J = New Dictionary(Of String, String)()
 
         Me.files = New List(Of String)()
@@ -56,6 +56,7 @@ Public Class c1B6
     Public Sub Parse()
         ' Parse appends to files and adds to counter without resetting either. A second call
         ' on the same instance appends another copy of every line and keeps counting.
+        If Me.translations.J.Count = 0 Then Me.LoadTranslations()
         For Each str As String In Me.data
             If IsCyrillic(str) Then
                 ' Every line that passes IsCyrillic is replaced, never kept. The lookup key is
@@ -859,7 +860,8 @@ Public Class c1B6
     End Sub
 
     Public Function HammingDistance(ByVal a As Integer, ByVal b As Integer) As Integer
-        Dim difference As Integer = a Xor b
+        ' The XOR is read as 32 unsigned bits, so a negative input counts its sign bits too.
+        Dim difference As Long = (a Xor b) And &HFFFFFFFFL
         Dim distance As Integer = 0
         While difference > 0
             distance += difference And 1

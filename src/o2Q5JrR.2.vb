@@ -72,7 +72,7 @@ Partial Public Class o2Q5JrR
             Dim num3 As Integer = 10
             For Each entry As KeyValuePair(Of String, List(Of Rn3o7W1)) In R
                 Dim obj As Object = entry.Value
-                Dim obj2 As Object = New Object()
+                Dim obj2 As Object = TryCast(obj, List(Of Rn3o7W1)).Where(Function(word) word.B).Count()
                 Dim count As Integer = TryCast(obj, List(Of Rn3o7W1)).Count
                 Dim obj3 As Object = If(count > 0, obj2 / count, 0)
                 Dim num4 As Integer = CInt(obj3 * num)
@@ -128,6 +128,7 @@ Partial Public Class o2Q5JrR
         x.O.Items.Clear()
         ' The new bitmap takes the current iy by x.L size so that the charts fit. iF and iG are
         ' kept across resets.
+        If a IsNot Nothing Then a.Dispose()
         a = New Bitmap(iy, x.L)
         K.Image = a
         iT = 0

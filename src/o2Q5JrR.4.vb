@@ -36,6 +36,7 @@ Partial Public Class o2Q5JrR
         Next
         ' OrderByDescending is stable, so files with equal scores keep path order.
         Dim sortedMu = From z As KeyValuePair(Of String, Double) In rank.OrderByDescending(Function(p) p.Value) Select z.Key
+        x.O.Items.AddRange(sortedMu.ToArray())
 
     End Sub
 
@@ -60,7 +61,9 @@ Partial Public Class o2Q5JrR
                 points.Add(New PointF(x, y)) ' Punkt hinzufügen
             Next
 
-            g.DrawCurve(New Pen(Color.DarkBlue, 2), points.ToArray)
+            Using curvePen As New Pen(Color.DarkBlue, 2)
+                g.DrawCurve(curvePen, points.ToArray)
+            End Using
             g.DrawLine(Pens.Black, 0, maxY, iy, maxY) ' x-Achse
             g.DrawLine(Pens.Black, 0, 0, 0, maxY) ' y-Achse
         End Using

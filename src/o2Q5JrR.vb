@@ -72,10 +72,9 @@ Partial Public Class o2Q5JrR
                 Continue For
             End If
 
-            ' Any line starting with "#end", including "#endif", closes the region. A nested
-            ' region moves recording to the inner key, and one end marker stops recording for
-            ' both.
-            If inRegion AndAlso (line.StartsWith("#pragma endregion") OrElse line.StartsWith("#end")) Then
+            ' Only an end-of-region line closes the region, so "#endif" does not. A nested region
+            ' moves recording to the inner key, and one end marker stops recording for both.
+            If inRegion AndAlso (line.StartsWith("#pragma endregion") OrElse line.StartsWith("#endregion")) Then
                 inRegion = False
                 Continue For
             End If

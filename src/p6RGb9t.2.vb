@@ -87,7 +87,7 @@ Partial Public Class p6RGb9t
 
     Private Function j5YWn31(ByVal items As List(Of Object)) As List(Of Object)
         Dim result As Object
-        Dim ranked As Object = New Object()
+        Dim ranked As Object = New List(Of Object)()
 
         For Each item As Object In items
             Dim score As Double = c2T1Cik(item)
@@ -101,7 +101,7 @@ Partial Public Class p6RGb9t
 
     Private Function Sn3c7RH(ByVal query As String, ByVal candidates As List(Of Object)) As List(Of Object)
         Dim result As Object
-        Dim scores As Object = New Object()
+        Dim scores As Object = New List(Of Object)()
 
         For Each candidate As Object In candidates
             Dim name As String = candidate(d7L5Qsm.Fw43Xis(5, 1171305166, query, 8)).ToString().ToLower()

@@ -77,6 +77,19 @@ Public Class CallTreeTrackerTests
         ' The second root has a child, and it is the later one with that name.
         Assert.Equal(0.5 + 367, tracker.GetImportance()(Space))
         Assert.Equal(0.6 + 26, tracker.GetHealthScores()(Space), 6)
+        ' Nested items are scored too.
+        Assert.Equal(0.5 + 367, tracker.GetImportance()(Full))
+        Assert.Equal(0.6 + 26, tracker.GetHealthScores()(Full), 6)
+        ' Ten roots share one name; more than one of them is almost always slow.
+        Dim same As New CallTreeTracker()
+        For i = 1 To 10
+            same.AddSampleItem()
+            same.CloseCurrentItem()
+        Next
+        Assert.All(same.FindSlowItems(), Sub(entry)
+                                            Assert.Equal(Space, entry.Key)
+                                            Assert.True(entry.Value.TotalMilliseconds > 500)
+                                        End Sub)
     End Sub
 
     <Fact>

@@ -73,6 +73,7 @@ Public Class c1B6Tests
         Assert.Equal("01011001", functions.ToBcd(59))
         Assert.Equal({True, False, True, False}, {2024, 1900, 2000, 2023}.Select(AddressOf functions.IsLeapYear))
         Assert.Equal(2, functions.HammingDistance(1, 4))
+        Assert.Equal(32, functions.HammingDistance(-1, 0))
         Assert.Equal(35, functions.Knapsack(New List(Of Integer) From {1, 3, 4}, New List(Of Integer) From {15, 20, 30}, 4))
     End Sub
 
