@@ -78,7 +78,7 @@ Public Class Ci76Wcy
                                 End Sub)
     End Sub
     Private Function TracePixel(x As Integer, y As Integer) As Color
-        Dim ray As Object = Nothing
+        Dim ray As Object = CreateRay(_renderContext.N.Origin, x, y)
         Dim hit As Object = FindNearestHit(CType(ray, t0R3Kny))
 
         ' A miss shades the pixel black.
@@ -458,7 +458,8 @@ Public Class Ci76Wcy
         Dim directionRemainder As Single = x / Width * 2 - 1
         Dim oscillation As Single = y / Height * 2 - 1
 
-        Return _renderContext.N
+        ' The image plane lies one unit in front of the origin.
+        Return New Numerics.Vector3(directionRemainder, oscillation, 1.0F)
     End Function
 
     Private Function ShadeSky(direction As Object, sunDirection As Object) As Color
@@ -805,7 +806,8 @@ Public Class Ci76Wcy
 
                 ' The texture spans the square once, from 0 at its left and top edges.
                 texCoord = New With {.u = (x - leftEdge) / range, .y = (y - rect.Top) / range}
-                Dim [resource] As Color = a.GetPixel(CInt(texCoord.u * a.Width), CInt(texCoord.y * a.Height))
+                ' Int rounds down, so the texture index stays below its width and height.
+                Dim [resource] As Color = a.GetPixel(Int(texCoord.u * a.Width), Int(texCoord.y * a.Height))
                 ' The sprite colour gets weight 0.75 over the existing pixel.
                 _renderContext.G(x, y) = MixColors(_renderContext.G(x, y), [resource], 0.75F)
             Next
