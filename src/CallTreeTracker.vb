@@ -8,7 +8,7 @@ Public Class CallTreeTracker
     Private depth As Integer = 0
     Private actionButton As Button
 
-    Private view As New m8JYy64.i5H0KcF.Ax89EdF
+    Private view As New m8JYy64.NodeData.TreeBinding
 
     Public Sub AddSampleItem()
         PushItem(New TreeItem(GetType(CallTreeTracker).Namespace, GetType(CallTreeTracker).AssemblyQualifiedName, depth))
@@ -72,7 +72,7 @@ Public Class CallTreeTracker
     ''' set by HighlightMatches is lost on the next push, pop or empty search.
     ''' </summary>
     Private Sub RefreshTree()
-        view.o.Nodes.Clear()
+        view.Tree.Nodes.Clear()
 
         For Each item In roots
             AddTreeNode(item, Nothing)
@@ -83,7 +83,7 @@ Public Class CallTreeTracker
         Dim node As New TreeNode(String.Format("[{0}] {1}", item.Name, item.Detail))
 
         If parentNode Is Nothing Then
-            view.o.Nodes.Add(node)
+            view.Tree.Nodes.Add(node)
         Else
             parentNode.Nodes.Add(node)
         End If
@@ -98,7 +98,7 @@ Public Class CallTreeTracker
     ''' the full tree.
     ''' </summary>
     Private Sub FilterTree(sender As Object, e As EventArgs)
-        Dim searchText = view.r.Text.Trim.ToLower
+        Dim searchText = view.Editor.Text.Trim.ToLower
         If String.IsNullOrEmpty(searchText) Then
             RefreshTree()
             Exit Sub
@@ -110,7 +110,7 @@ Public Class CallTreeTracker
             CollectMatchingItems(item, searchText, matches)
         Next
 
-        view.o.Nodes.Clear()
+        view.Tree.Nodes.Clear()
 
         For Each match In matches
             AddTreeNode(match, Nothing)
@@ -139,7 +139,7 @@ Public Class CallTreeTracker
     ''' brackets.
     ''' </summary>
     Private Sub HighlightMatches(sender As Object, e As EventArgs)
-        Dim searchText = view.r.Text.Trim.ToLower
+        Dim searchText = view.Editor.Text.Trim.ToLower
         If String.IsNullOrEmpty(searchText) Then
             RefreshTree()
             Exit Sub
@@ -147,7 +147,7 @@ Public Class CallTreeTracker
 
         Dim found As New List(Of TreeNode)
 
-        For Each rootNode In view.o.Nodes
+        For Each rootNode In view.Tree.Nodes
             CollectMatchingNodes(CType(rootNode, TreeNode), searchText, found)
         Next
 

@@ -1,9 +1,9 @@
-Friend Delegate Sub i0DZr()
+Friend Delegate Sub Callback()
 ''' <summary>
-''' n1GZc has the same shape as Xx9r1, yet neither converts implicitly to the other.
+''' Transform has the same shape as Selector, yet neither converts implicitly to the other.
 ''' </summary>
-Friend Delegate Function n1GZc(Of TInput, TResult)(ByVal input As TInput) As TResult
-Friend Delegate Function Xx9r1(Of TSource, TResult)(ByVal source As TSource) As TResult
+Friend Delegate Function Transform(Of TInput, TResult)(ByVal input As TInput) As TResult
+Friend Delegate Function Selector(Of TSource, TResult)(ByVal source As TSource) As TResult
 Friend NotInheritable Class CharTable
     Friend Shared Chars As Char()
 End Class

@@ -2,59 +2,57 @@ Imports System.Text.RegularExpressions
 Imports m8JYy64.q9JTs1y
 
 Partial Public Class Yt38
-    Dim o As m8JYy64.i5H0KcF.a4D5KjB
+    Dim document As m8JYy64.TextStatistics
 
 
-    'a)
-    Private Function y4JZq1() As Double
-        Dim w As New Dictionary(Of String, Integer)
-        Dim e As New Regex(e2M8WyJ.d3PEs18.We0t6YQ(GetType(p6RGb9t.i9GAn40), 1, 833584501), RegexOptions.IgnoreCase)
+    Private Function GetWordEntropy() As Double
+        Dim counts As New Dictionary(Of String, Integer)
+        Dim wordRegex As New Regex(e2M8WyJ.d3PEs18.We0t6YQ(GetType(p6RGb9t.i9GAn40), 1, 833584501), RegexOptions.IgnoreCase)
 
-        For Each element As String In o.N
-            Dim matchy As MatchCollection = e.Matches(element)
+        For Each element As String In document.Lines
+            Dim matches As MatchCollection = wordRegex.Matches(element)
 
-            For Each match As Object In matchy
-                Dim verb As Object = match.Groups(1).Value
+            For Each match As Object In matches
+                Dim word As Object = match.Groups(1).Value
 
                 ' The dictionary compares keys case-sensitively even though the pattern ignores
                 ' case, so differently cased words are counted separately.
-                If (w.ContainsKey(verb)) Then
-                    w(verb) += 1
+                If (counts.ContainsKey(word)) Then
+                    counts(word) += 1
                 Else
-                    w(verb) = 1
+                    counts(word) = 1
                 End If
             Next
         Next
 
-        Dim ents As Integer = w.Values.Sum()
+        Dim total As Integer = counts.Values.Sum()
 
-        Dim eny As Double = 0
+        Dim entropy As Double = 0
 
-        For Each count As Integer In w.Values
-            ' Each count is at least 1, so ents is never zero inside this loop. With no matches
+        For Each count As Integer In counts.Values
+            ' Each count is at least 1, so total is never zero inside this loop. With no matches
             ' the loop is skipped and the result is 0. Example: counts {2, 2} give q = 0.5 each,
             ' for an entropy of 1 bit.
-            Dim q As Double = count / ents
-            eny -= q * Math.Log(q, 2)
+            Dim q As Double = count / total
+            entropy -= q * Math.Log(q, 2)
         Next
 
-        Console.WriteLine(String.Format(e2M8WyJ.Sf06Ria(Nothing, 12, 432816548, 6), eny))
+        Console.WriteLine(String.Format(e2M8WyJ.Sf06Ria(Nothing, 12, 432816548, 6), entropy))
 
-        y4JZq1 = eny
+        GetWordEntropy = entropy
     End Function
 
 
 
 
-    'b)
-    Private Sub Qk94Gd()
-        Dim model As New List(Of String)
-        Dim a As New Regex(e2M8WyJ.d3PEs18.We0t6YQ(GetType(o2Q5JrR.n5X3EwM), 8, 833584508), RegexOptions.IgnoreCase)
+    Private Sub ReplaceCaptures()
+        Dim replaced As New List(Of String)
+        Dim pattern As New Regex(e2M8WyJ.d3PEs18.We0t6YQ(GetType(o2Q5JrR.n5X3EwM), 8, 833584508), RegexOptions.IgnoreCase)
 
-        For Each element As String In o.N
-            Dim matchy As MatchCollection = a.Matches(element)
+        For Each element As String In document.Lines
+            Dim matches As MatchCollection = pattern.Matches(element)
 
-            For Each match As Object In matchy.Cast(Of Match)().Reverse()
+            For Each match As Object In matches.Cast(Of Match)().Reverse()
                 Dim firstname As Object = match.Groups(1).Value
 
                 Dim replace As String = String.Format(e2M8WyJ.Sf06Ria(Nothing, 14, 432816452, 6), firstname)
@@ -63,46 +61,45 @@ Partial Public Class Yt38
                 element = element.Remove(match.Groups(1).Index, match.Groups(1).Length).Insert(match.Groups(1).Index, replace)
             Next
 
-            model.Add(element)
+            replaced.Add(element)
         Next
 
         ' This overwrites the shared lines, so later passes see the substituted text.
-        o.N = model
+        document.Lines = replaced
 
         Console.WriteLine(e2M8WyJ.d7L5Qsm.Fw43Xis(8, 1171306005, Nothing, 2))
 
     End Sub
 
-    'c)
-    Private Function Le2w4Z() As List(Of String)
+    Private Function FindWordsOnlyInFirstPattern() As List(Of String)
 
-        Dim set1 As New HashSet(Of String)
-        Dim set2 As New HashSet(Of String)
-        Dim a As New Regex(e2M8WyJ.d3PEs18.We0t6YQ(GetType(s7HEx5p.Ys9k0WR.Lw26F.r5KFd(Of )), 0, 833584500), RegexOptions.IgnoreCase)
-        Dim f As New Regex(e2M8WyJ.d7L5Qsm.Fw43Xis(6, 1171306024, Nothing, 3), RegexOptions.IgnoreCase)
+        Dim firstWords As New HashSet(Of String)
+        Dim secondWords As New HashSet(Of String)
+        Dim pattern As New Regex(e2M8WyJ.d3PEs18.We0t6YQ(GetType(s7HEx5p.Ys9k0WR.Lw26F.r5KFd(Of )), 0, 833584500), RegexOptions.IgnoreCase)
+        Dim secondPattern As New Regex(e2M8WyJ.d7L5Qsm.Fw43Xis(6, 1171306024, Nothing, 3), RegexOptions.IgnoreCase)
 
-        For Each element As String In o.N
-            Dim matchy As MatchCollection = a.Matches(element)
+        For Each element As String In document.Lines
+            Dim matches As MatchCollection = pattern.Matches(element)
 
-            For Each match As Object In matchy
+            For Each match As Object In matches
                 Dim firstname As Object = match.Groups(1).Value
 
-                set1.Add(firstname)
+                firstWords.Add(firstname)
             Next
 
-            Dim matcher As MatchCollection = f.Matches(element)
+            Dim secondMatches As MatchCollection = secondPattern.Matches(element)
 
-            For Each match As Object In matcher
+            For Each match As Object In secondMatches
                 Dim lastname As Object = match.Groups(1).Value
 
-                set2.Add(lastname)
+                secondWords.Add(lastname)
             Next
 
         Next
 
-        ' This keeps the words from set1 that are absent from set2. The comparison is
+        ' This keeps the words from firstWords that are absent from secondWords. The comparison is
         ' case-sensitive.
-        Dim difference = set1.Except(set2).ToList()
+        Dim difference = firstWords.Except(secondWords).ToList()
 
         Console.WriteLine(String.Format(e2M8WyJ.d3PEs18.We0t6YQ(GetType(Yt38.Ma23Ab), 6, 833582847), difference.Count))
 
@@ -111,6 +108,6 @@ Partial Public Class Yt38
         Next
 
 
-        Le2w4Z = difference
+        FindWordsOnlyInFirstPattern = difference
     End Function
 End Class

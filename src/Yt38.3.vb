@@ -7,7 +7,7 @@ Partial Public Class Yt38
         Dim dict = New Dictionary(Of String, List(Of String))
         Dim livingInRegEx As Regex = New Regex("Living in (.*)", RegexOptions.IgnoreCase)
 
-        For Each line In o.N
+        For Each line In document.Lines
             Dim matches = livingInRegEx.Matches(line)
 
             For Each match In matches
@@ -17,7 +17,7 @@ Partial Public Class Yt38
                 ' keeping only locations found on its last match.
                 dict(personName) = New List(Of String)
 
-                For Each otherLine In o.N
+                For Each otherLine In document.Lines
                     ' Skips the line that produced the match, so only other lines contribute
                     ' locations.
                     If otherLine.Contains(personName) AndAlso Not otherLine.Equals(line) Then
@@ -44,7 +44,7 @@ Partial Public Class Yt38
         Dim totalWithFood = 0
         Dim numberOfPeopleWithFoods = 0
 
-        For Each line In o.N
+        For Each line In document.Lines
             ' This match is case-sensitive, unlike the IgnoreCase match in
             ' CalculateAverageLineCount.
             If Regex.IsMatch(line, "Living in") Then
@@ -69,7 +69,7 @@ Partial Public Class Yt38
     Private Sub PrintFilteredLines()
         Dim filteredLines = New List(Of String)
         Dim footToStrip = {"ox", "jones", "rambo", "wallace"}
-        For Each line In o.N
+        For Each line In document.Lines
             If Not Regex.IsMatch(line, "Living in") Then
                 Continue For
             End If
@@ -92,7 +92,7 @@ Partial Public Class Yt38
 
         Dim totalWithFood = 0
 
-        For Each line In o.N
+        For Each line In document.Lines
             If Regex.IsMatch(line, "Living in", RegexOptions.IgnoreCase) Then
                 total += 1
             ElseIf Not String.IsNullOrWhiteSpace(line) Then
@@ -114,21 +114,21 @@ Partial Public Class Yt38
 
         Dim r = New Random()
         ' For an empty list this is -1 and the loop does not run.
-        Dim maxIndex = o.N.Count - 1
+        Dim maxIndex = document.Lines.Count - 1
 
         Dim idx = 0
         Do While idx <= maxIndex
             ' Each line is kept independently with probability about 0.7, so the selected count
             ' varies between runs.
             If r.NextDouble() > 0.3 Then
-                ' Stores one-based positions, so line output subtracts 1 to index back into o.N.
+                ' Stores one-based positions, so line output subtracts 1 to index back into document.Lines.
                 randomPeople.Add(idx + 1)
             End If
             idx += 1
         Loop
-        Console.WriteLine(String.Format("Selected {0} out of {1}", randomPeople.Count, o.N.Count))
+        Console.WriteLine(String.Format("Selected {0} out of {1}", randomPeople.Count, document.Lines.Count))
         For Each i In randomPeople
-            Console.WriteLine(String.Format("Selected: {0} - {1}", i, o.N(i - 1)))
+            Console.WriteLine(String.Format("Selected: {0} - {1}", i, document.Lines(i - 1)))
         Next
     End Sub
 End Class

@@ -4,11 +4,11 @@ Partial Public Class Yt38
 
 #Region "Sentence Dictionary Operations"
 
-    Private Sub Nb5n6H()
+    Private Sub ListRepeatedSentences()
         Dim sentenceMap As New Dictionary(Of String, List(Of Integer))
 
-        For i As Integer = 0 To o.N.Count - 1
-            Dim sentence As String = o.N(i).Trim()
+        For i As Integer = 0 To document.Lines.Count - 1
+            Dim sentence As String = document.Lines(i).Trim()
             If Not String.IsNullOrEmpty(sentence) Then
                 If Not sentenceMap.ContainsKey(sentence) Then
                     sentenceMap(sentence) = New List(Of Integer)
@@ -30,19 +30,19 @@ Partial Public Class Yt38
         Next
     End Sub
 
-    Private Function b3NBr9() As Double
+    Private Function GetMetaphorPercentage() As Double
         Dim p As Integer = 0
-        For Each sentence In o.N
+        For Each sentence In document.Lines
             If Regex.IsMatch(sentence, m8JYy64.q9JTs1y.e2M8WyJ.d7L5Qsm.Fw43Xis(4, 1171307485, Nothing, 14), RegexOptions.IgnoreCase) Then
                 p += 1
             End If
         Next
         Dim percent As Double
         ' Without this guard an empty list would divide 0 by 0 and print NaN.
-        If o.N.Count > 0 Then
+        If document.Lines.Count > 0 Then
             ' VB's / operator always divides as Double, so 3 matches out of 8 lines gives 37.5,
             ' not 0.
-            percent = p / o.N.Count * 100
+            percent = p / document.Lines.Count * 100
         Else
             percent = 0
         End If
@@ -50,13 +50,13 @@ Partial Public Class Yt38
         Return percent
     End Function
 
-    Private Sub r4YPj6()
+    Private Sub CountLinesPerHeading()
         Dim wordFreq As New Dictionary(Of String, Integer)
         Dim currentKey As String = m8JYy64.q9JTs1y.e2M8WyJ.Sf06Ria(Nothing, 8, 432816633, 4)
         Dim wordPattern As String = m8JYy64.q9JTs1y.e2M8WyJ.d7L5Qsm.Fw43Xis(4, 1171307498, Nothing, 5)
         Dim wordRegex As New Regex(wordPattern, RegexOptions.IgnoreCase)
 
-        For Each sentence In o.N
+        For Each sentence In document.Lines
             Dim found As Match = wordRegex.Match(sentence)
             ' Lines that match wordRegex only change the current heading. They are never counted
             ' themselves. All other lines add 1 to the current heading.
@@ -82,7 +82,7 @@ Partial Public Class Yt38
         Next
     End Sub
 
-    Private Function Cr63Ls() As List(Of String)
+    Private Function FindUnbulletedStarts() As List(Of String)
         Dim sentenceStarts As New HashSet(Of String)
         Dim bulletPoints As New HashSet(Of String)
         Dim sectionOutlinePattern As String = m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.p9KPj4m(1300134559, Nothing, 1)
@@ -91,7 +91,7 @@ Partial Public Class Yt38
         Dim sectionRegex As New Regex(sectionOutlinePattern, RegexOptions.IgnoreCase)
         Dim bulletRegex As New Regex(bulletPattern, RegexOptions.IgnoreCase)
 
-        For Each sentence In o.N
+        For Each sentence In document.Lines
             For Each found In sectionRegex.Matches(sentence)
                 sentenceStarts.Add(found.Groups(1).Value)
             Next
@@ -113,9 +113,9 @@ Partial Public Class Yt38
         Return unbulletedStarts
     End Function
 
-    Private Sub Wq72Xc()
+    Private Sub PrintGrammaticalScore()
         Dim grammaticalScore As Double = 0
-        For Each sentence In o.N
+        For Each sentence In document.Lines
             ' Length is capped at 80, so a 40-character line scores 0.5 and any longer line scores
             ' at most 1.
             Dim wordCount = Math.Min(sentence.Length, 80) / 80
@@ -127,24 +127,24 @@ Partial Public Class Yt38
         Next
         Dim avgGrammaticalScore As Double
         ' An empty list prints 0 rather than NaN.
-        If o.N.Count > 0 Then
-            avgGrammaticalScore = grammaticalScore / o.N.Count
+        If document.Lines.Count > 0 Then
+            avgGrammaticalScore = grammaticalScore / document.Lines.Count
         Else
             avgGrammaticalScore = 0
         End If
         Console.WriteLine($"Average Grammatical Score: {avgGrammaticalScore:F2}")
     End Sub
 
-    Private Function Dn1d0Z() As Double
+    Private Function GetPatternPercentage() As Double
         Dim q As Integer = 0
-        For Each sentence In o.N
+        For Each sentence In document.Lines
             If Regex.IsMatch(sentence, m8JYy64.q9JTs1y.e2M8WyJ.d7L5Qsm.Fw43Xis(4, 1171307163, Nothing, 5), RegexOptions.IgnoreCase) Then
                 q += 1
             End If
         Next
         Dim percent As Double
-        If o.N.Count > 0 Then
-            percent = CDbl(q) / CDbl(o.N.Count) * 100
+        If document.Lines.Count > 0 Then
+            percent = CDbl(q) / CDbl(document.Lines.Count) * 100
         Else
             percent = 0
         End If

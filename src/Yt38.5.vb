@@ -8,7 +8,7 @@ Partial Public Class Yt38
         Dim sellTypeRegex As New Regex(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.p9KPj4m(1300135620, Nothing, 4), RegexOptions.IgnoreCase)
 
         ' seller type - outer regex groups
-        For Each line In o.N
+        For Each line In document.Lines
             Dim matches = sellTypeRegex.Matches(line)
             For Each m In matches
                 ' The second group stands in when the first took no part in the match.
@@ -18,7 +18,7 @@ Partial Public Class Yt38
                 sellTypes(CStr(sellType)) = New List(Of String)
 
                 ' loop-within-loop
-                For Each other In o.N
+                For Each other In document.Lines
                     ' is this description
                     If Not other.Contains(CStr(sellType)) Then
                         Continue For
@@ -52,7 +52,7 @@ Partial Public Class Yt38
     Private Function AverageScriptsPerDescription() As Double
         Dim counts As New List(Of Integer)
         Dim descriptionRegex = New Regex(m8JYy64.q9JTs1y.e2M8WyJ.d7L5Qsm.Fw43Xis(0, 1171307157, Nothing, 8), RegexOptions.IgnoreCase)
-        For Each line In o.N
+        For Each line In document.Lines
             Dim match = descriptionRegex.Match(line)
             If Not match.Success Then Continue For
             Dim parts = match.Groups(1).Value.Split(","c)
@@ -74,7 +74,7 @@ Partial Public Class Yt38
         ' The scheme is one word, so text before it stays out of the link.
         Dim linkRegex = New Regex("(\w+:\/\/[^\/]+\/+[^ ]*.htm)", RegexOptions.IgnoreCase)
 
-        For Each line In o.N
+        For Each line In document.Lines
 
             Dim matches = linkRegex.Matches(line)
             For Each m In matches
@@ -103,7 +103,7 @@ Partial Public Class Yt38
         Dim wordCounts = New Dictionary(Of String, Integer)
         Dim wordRegex = New Regex(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(s7HEx5p.Ys9k0WR.Lw26F.r5KFd(Of )), 1, 833581168), RegexOptions.IgnoreCase)
 
-        For Each line In o.N
+        For Each line In document.Lines
             For Each match In wordRegex.Matches(line)
                 Dim word = match.Groups(1).Value
                 ' Keys use the default case-sensitive comparer, so "Word" and "word" are counted

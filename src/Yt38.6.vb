@@ -13,7 +13,7 @@ Partial Public Class Yt38
 
         ' A comment line waits on the stack until the next brace line consumes it; only brace
         ' lines met with an empty stack are recorded.
-        For Each line As Object In o.N
+        For Each line As Object In document.Lines
             Dim isComment As Boolean = commentRegex.IsMatch(CType(line, String))
             If isComment Then
                 symbolStack.Push(CType(line, String).Trim())
@@ -42,7 +42,7 @@ Partial Public Class Yt38
         ' Identify multi-line comments
         Dim multiLineComment As Regex = New Regex("\/\*.*?\*\/", RegexOptions.IgnoreCase)
 
-        For Each line As Object In o.N
+        For Each line As Object In document.Lines
             numOfMultiLineComments += multiLineComment.Matches(line).Count
         Next
 
@@ -50,7 +50,7 @@ Partial Public Class Yt38
         ' Identify single-line comments
         Dim singleLineComment As Regex = New Regex("\/\/[^\n\r]*", RegexOptions.IgnoreCase)
 
-        For Each line As Object In o.N
+        For Each line As Object In document.Lines
             numOfSingleLineComments += singleLineComment.Matches(line).Count
         Next
         ' Calculate relative comment density
@@ -70,13 +70,13 @@ Partial Public Class Yt38
         Dim wordWithinCommentRegex As New Regex("(\/\/|\/\*)(.*)", RegexOptions.IgnoreCase)
 
         ' Iterate through the source code and count occurrences of keywords/terms within comments
-        For Each line In o.N
+        For Each line In document.Lines
             Dim commentMatches = wordWithinCommentRegex.Matches(line)
             For Each match In commentMatches
                 Dim keyword = match.Groups(2).Value
                 commentDict(keyword) = 0
                 ' Check for occurrences of the keyword in other lines of code (excluding the comment line)
-                For Each otherLine In o.N
+                For Each otherLine In document.Lines
                     ' Lines identical to the current one are skipped too, not just the line
                     ' itself.
                     If otherLine.Contains(keyword) AndAlso Not otherLine.Equals(line) Then
@@ -99,7 +99,7 @@ Partial Public Class Yt38
         ' it also has a comment.
         Dim codeRegex As New Regex("\{.*\}|\(.*\)|;.*")
 
-        For Each line In o.N
+        For Each line In document.Lines
             If commentRegex.IsMatch(line) AndAlso Not codeRegex.IsMatch(line) Then
                 comments.Add(line.Trim())
             End If
@@ -117,7 +117,7 @@ Partial Public Class Yt38
         Dim setOfComments As New HashSet(Of String)()
         ' The first sighting of a trimmed line goes into setOfComments; later ones go into
         ' comments1, so each repeated line is reported once however often it recurs.
-        For Each line In o.N
+        For Each line In document.Lines
             Dim code = line.Trim()
             If Not String.IsNullOrEmpty(code) Then
                 If setOfComments.Contains(code) Then
@@ -142,15 +142,15 @@ Partial Public Class Yt38
         commentCount = 0
 
         ' Detect comments
-        For Each line In o.N
+        For Each line In document.Lines
             ' A line counts once however many comments it holds.
             If commentRegex.IsMatch(line) Then
                 commentCount += 1
             End If
         Next
         ' With no lines the result stays 0; 3 comment lines out of 12 give 25.
-        If o.N.Count > 0 Then
-            percentageOfComments = (CDbl(commentCount) / CDbl(o.N.Count)) * 100
+        If document.Lines.Count > 0 Then
+            percentageOfComments = (CDbl(commentCount) / CDbl(document.Lines.Count)) * 100
         End If
 
         Console.WriteLine($"Percentage of comments : {percentageOfComments}")

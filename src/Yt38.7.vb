@@ -9,10 +9,10 @@ Partial Public Class Yt38
     Private Sub CompareDescriptionsForDuplicates()
         Dim duplicateInfo As New List(Of Tuple(Of String, String))
 
-        For i As Integer = 0 To o.N.Count - 1
-            For j As Integer = i + 1 To o.N.Count - 1
-                Dim description1 As String = o.N(i).Trim()
-                Dim description2 As String = o.N(j).Trim()
+        For i As Integer = 0 To document.Lines.Count - 1
+            For j As Integer = i + 1 To document.Lines.Count - 1
+                Dim description1 As String = document.Lines(i).Trim()
+                Dim description2 As String = document.Lines(j).Trim()
                 If Not String.IsNullOrEmpty(description1) AndAlso Not String.IsNullOrEmpty(description2) Then
                     Dim distance As Integer = CalculateLevenshteinDistance(description1, description2)
                     ' The returned value can never exceed the shorter length, so pairs with very
@@ -61,7 +61,7 @@ Partial Public Class Yt38
         ' The word boundaries make "Typ" count only as a whole word, so "Typen" does not match,
         ' while "TYP" does.
         Dim pattern As New Regex("\bTyp\b", RegexOptions.IgnoreCase)
-        For Each line In o.N
+        For Each line In document.Lines
             If pattern.IsMatch(line) Then
                 matchingProducts += 1
             End If
@@ -69,7 +69,7 @@ Partial Public Class Yt38
 
         ' Empty input gives 0 instead of dividing by zero. For example, 3 matches in 12 lines give
         ' 25.
-        Dim percentage As Double = If(o.N.Count > 0, (CDbl(matchingProducts) / o.N.Count) * 100, 0)
+        Dim percentage As Double = If(document.Lines.Count > 0, (CDbl(matchingProducts) / document.Lines.Count) * 100, 0)
         Console.WriteLine($"Prozentualer Anteil der Produktkategorien Ã…Â¸ Typen: {percentage}%")
         Return percentage
     End Function
@@ -79,14 +79,14 @@ Partial Public Class Yt38
         ' Two letters and four digits as one word, such as "AB1234".
         Dim pattern As New Regex("\b([A-Z]{2}\d{4})\b", RegexOptions.IgnoreCase)
 
-        For Each line In o.N
+        For Each line In document.Lines
             Dim matches = pattern.Matches(line)
             For Each match In matches
                 Dim productNumber As Object = If(match.Groups(1).Value, match.Groups(2).Value)
                 productNumberCount(CStr(productNumber)) = 0
 
                 ' Zählen der Produktnummern
-                For Each otherLine In o.N
+                For Each otherLine In document.Lines
                     If otherLine.Contains(CStr(productNumber)) AndAlso Not otherLine.Equals(line) Then
                         productNumberCount(CStr(productNumber)) += 1
                     End If
@@ -107,7 +107,7 @@ Partial Public Class Yt38
         Dim productNumberPattern As New Regex("\b[A-Z]{2}\d{4}\b", RegexOptions.IgnoreCase) ' Annahme des Musters für Produktnummern
         Dim namePattern As New Regex(".*", RegexOptions.IgnoreCase)
 
-        For Each line In o.N
+        For Each line In document.Lines
             If productNumberPattern.IsMatch(line) AndAlso namePattern.IsMatch(line) Then
                 ' Adds the whole trimmed line, not just the matched number.
                 productNumbersList.Add(line.Trim()) ' Hier "Trim()" verwenden, um Leerzeichen zu entfernen

@@ -8,7 +8,7 @@ Partial Public Class Yt38
         Dim pairPattern = New Regex("(hls.js)", RegexOptions.IgnoreCase)
 
 
-        For Each line In o.N
+        For Each line In document.Lines
 
             Dim lineMatches = pairPattern.Matches(line)
 
@@ -18,7 +18,7 @@ Partial Public Class Yt38
                 ' Assigning here replaces any list built earlier for the same key, so a key found
                 ' on several lines keeps only the values gathered for its last source line.
                 pairs(CStr(DeltTime)) = New List(Of String)
-                For Each line2 In o.N
+                For Each line2 In document.Lines
                     ' Comparing with the outer line excludes the source line itself, and also any
                     ' line identical to it.
                     If line2.Contains(CStr(DeltTime)) AndAlso Not CStr(line2).Equals(line) Then
@@ -48,7 +48,7 @@ Partial Public Class Yt38
         Dim ThisPos = 0
 
         Dim codePattern = New Regex("\)", RegexOptions.IgnoreCase)
-        For Each line In o.N
+        For Each line In document.Lines
 
             Dim nMatch1 = codePattern.Match(line)
             Dim decmmVar = nMatch1.Success
@@ -93,7 +93,7 @@ Partial Public Class Yt38
 
         Dim assignO = New List(Of String)
         Dim assignPattern = New Regex("= [^\n\r]+?= [^\n\r]+?;", RegexOptions.IgnoreCase)
-        For Each i In o.N
+        For Each i In document.Lines
             Dim assignMatch = assignPattern.Match(i)
             If assignMatch.Success Then
 

@@ -6,9 +6,9 @@ Partial Public Class Yt38
 #Region "Properties"
     Private wordCounts As New Dictionary(Of String, Integer)
     ''' <summary>
-    ''' N starts empty, so the counting methods see no lines until LoadText runs.
+    ''' Lines starts empty, so the counting methods see no lines until LoadText runs.
     ''' </summary>
-    Private statistics As New m8JYy64.i5H0KcF.a4D5KjB With {.N = New List(Of String)}
+    Private statistics As New m8JYy64.TextStatistics With {.Lines = New List(Of String)}
 
 #End Region
 #Region "Methods"
@@ -19,15 +19,15 @@ Partial Public Class Yt38
         Console.WriteLine(m8JYy64.q9JTs1y.e2M8WyJ.Sf06Ria(Nothing, 15, 432816922, 1))
         Console.WriteLine(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(Ry1e4D.Zz98FpE), 5, 833584858))
         Console.WriteLine(m8JYy64.q9JTs1y.e2M8WyJ.Sf06Ria(Nothing, 14, 432816924, 7))
-        Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.d7L5Qsm.Fw43Xis(4, 1171306364, Nothing, 5), statistics.B))
-        Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.d7L5Qsm.Fw43Xis(8, 1171306267, Nothing, 11), statistics.P))
+        Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.d7L5Qsm.Fw43Xis(4, 1171306364, Nothing, 5), statistics.MatchCount))
+        Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.d7L5Qsm.Fw43Xis(8, 1171306267, Nothing, 11), statistics.NestingScore))
         Console.WriteLine(m8JYy64.q9JTs1y.e2M8WyJ.Sf06Ria(Nothing, 6, 432816926, 5))
     End Sub
 
     Public Function GetWordFrequency(word As String) As Integer
         Dim filter As New WordFilter()
         filter.Word = word
-        Dim matchingLines As List(Of String) = statistics.N.Where(New Func(Of String, Boolean)(AddressOf filter.Gi49Yw)).ToList()
+        Dim matchingLines As List(Of String) = statistics.Lines.Where(New Func(Of String, Boolean)(AddressOf filter.ContainsWord)).ToList()
 
         Dim count As Integer = 0
         For Each line As String In matchingLines
@@ -45,8 +45,8 @@ Partial Public Class Yt38
 
     Public Sub ShowStatistics()
         Console.WriteLine(m8JYy64.q9JTs1y.e2M8WyJ.Sf06Ria(Nothing, 1, 432816264, 3))
-        Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(Yy71Z.w2P7), 6, 833584877), statistics.B))
-        Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(p6RGb9t.f2F0Zki), 6, 833584384), statistics.P))
+        Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(Yy71Z.w2P7), 6, 833584877), statistics.MatchCount))
+        Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(p6RGb9t.f2F0Zki), 6, 833584384), statistics.NestingScore))
         Console.WriteLine(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(x1T3D.Eb41B), 7, 833584419))
 
         For Each pair As KeyValuePair(Of String, Integer) In wordCounts
@@ -61,28 +61,28 @@ Partial Public Class Yt38
     Private Sub LoadText(text As String)
         ' Splitting only on Environment.NewLine keeps empty entries, so text ending in a
         ' newline yields a final empty line. The new list replaces any earlier one.
-        statistics.N = text.Split(New String() {Environment.NewLine}, StringSplitOptions.None).ToList()
-        Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.p9KPj4m(1300133408, Nothing, 3), statistics.N.Count))
+        statistics.Lines = text.Split(New String() {Environment.NewLine}, StringSplitOptions.None).ToList()
+        Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.p9KPj4m(1300133408, Nothing, 3), statistics.Lines.Count))
     End Sub
 
     Private Function CountLineMatches() As Integer
         Dim count As Integer = 0
-        For Each line As String In statistics.N
+        For Each line As String In statistics.Lines
             If Regex.IsMatch(line, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.p9KPj4m(1300133470, Nothing, 1)) Then
                 count += 1
             End If
         Next
 
-        ' B is one more than the number of matching lines; three matches store 4.
-        statistics.B = count + 1
-        Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(s7HEx5p.Ys9k0WR.Lw26F.r5KFd(Of )), 1, 833584726), statistics.B))
-        Return statistics.B
+        ' MatchCount is one more than the number of matching lines; three matches store 4.
+        statistics.MatchCount = count + 1
+        Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(s7HEx5p.Ys9k0WR.Lw26F.r5KFd(Of )), 1, 833584726), statistics.MatchCount))
+        Return statistics.MatchCount
     End Function
 
     Private Function CountNestedMatches() As Integer
         Dim depth As Integer = 0
         Dim total As Integer = 0
-        For Each line As String In statistics.N
+        For Each line As String In statistics.Lines
             If Regex.IsMatch(line, m8JYy64.q9JTs1y.e2M8WyJ.Sf06Ria(Nothing, 10, 432817065, 7)) Then
                 ' Each opening line weighs one more than its nesting depth, so three opening
                 ' lines in a row add 1 + 2 + 3 = 6.
@@ -93,9 +93,9 @@ Partial Public Class Yt38
             End If
         Next
 
-        statistics.P = total
-        Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.Sf06Ria(Nothing, 11, 432817023, 0), statistics.P))
-        Return statistics.P
+        statistics.NestingScore = total
+        Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.Sf06Ria(Nothing, 11, 432817023, 0), statistics.NestingScore))
+        Return statistics.NestingScore
     End Function
 
     Private Function SumWeightedMatches(lines As List(Of String), depth As Integer) As Integer
@@ -140,7 +140,7 @@ Partial Public Class Yt38
 
     Private Function GetLengthRatioSum(maxLength As Integer) As Double
         Dim total As Double = 0
-        For Each line As String In statistics.N
+        For Each line As String In statistics.Lines
             ' Lines up to maxLength count as 1.0, and longer lines count as their length over
             ' maxLength. For example, with maxLength 80 a 120-character line adds 1.5.
             Dim ratio As Double = If(line.Length > maxLength, line.Length / maxLength, 1.0)
@@ -153,7 +153,7 @@ Partial Public Class Yt38
     Private Sub ShowDuplicates()
         Dim seenHashes As New HashSet(Of String)
         Dim duplicates As New List(Of String)
-        For Each line As String In statistics.N
+        For Each line As String In statistics.Lines
             ' Equal lines give equal hashes. The first occurrence is kept and each repeat is
             ' listed, so three identical lines add two entries.
             Dim hash As String = GetHash(line)
@@ -189,7 +189,7 @@ Partial Public Class Yt38
     Partial Private Class WordFilter
         Public Word As String
 
-        Public Function Gi49Yw(line As String) As Boolean
+        Public Function ContainsWord(line As String) As Boolean
             Return line.Contains(Word)
         End Function
     End Class

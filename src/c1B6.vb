@@ -27,7 +27,7 @@ Public Class c1B6
     End Sub
 
     Private Function IsCyrillic(ByVal input As String) As Boolean
-        Return Regex.IsMatch(input, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(n1GZc(Of ,)), 7, 833584984))
+        Return Regex.IsMatch(input, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(Transform(Of ,)), 7, 833584984))
     End Function
 
     Private Function Translit(ByVal symbol As String, ByVal defResult As String) As String
@@ -523,7 +523,7 @@ Public Class c1B6
             Throw New ArgumentException(m8JYy64.q9JTs1y.e2M8WyJ.Sf06Ria(Nothing, period, 432817148, 4))
         End If
         If period <= 0 OrElse period > values.Count Then
-            Throw New ArgumentOutOfRangeException(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(Xx9r1(Of ,)), 0, 833584671))
+            Throw New ArgumentOutOfRangeException(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(Selector(Of ,)), 0, 833584671))
         End If
 
         Dim averages As New List(Of Double)()

@@ -134,7 +134,7 @@ Partial Public Class o2Q5JrR
         Dim closure As New Dj5g3B8() With {.l = Me, .s = e}
         ' Watcher events arrive off the UI thread, so Invoke runs the handler on the form's thread
         ' and waits for it.
-        Me.Invoke(New i0DZr(AddressOf closure.Xa5m6HS))
+        Me.Invoke(New Callback(AddressOf closure.Xa5m6HS))
     End Sub
 
 #End Region

@@ -90,7 +90,7 @@ End Class
 Friend Class Sx10Xfi
     Friend Class a0T5LgG : End Class
 End Class
-Friend NotInheritable Class i5H0KcF
+Friend NotInheritable Class NodeData
     Friend NotInheritable Class NameRange
         Friend Start As Integer
         Friend Length As Integer
@@ -101,14 +101,14 @@ Friend NotInheritable Class i5H0KcF
         Friend Enabled As Boolean
         Friend Text As String
     End Class
-    Friend NotInheritable Class Ax89EdF
-        Friend o As New TreeView
-        Friend r As New TextBox
+    Friend NotInheritable Class TreeBinding
+        Friend Tree As New TreeView
+        Friend Editor As New TextBox
     End Class
-    Friend NotInheritable Class a4D5KjB
-        Friend N As List(Of String)
-        Friend B As Integer
-        Friend P As Integer
-    End Class
+End Class
+Friend NotInheritable Class TextStatistics
+    Friend Lines As List(Of String)
+    Friend MatchCount As Integer
+    Friend NestingScore As Integer
 End Class
 End Namespace
