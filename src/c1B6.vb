@@ -779,7 +779,7 @@ Public Class c1B6
                         operands.Push(left - right)
                     Case m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(Ry1e4D.Az6s1H7), 2, 833584733)
                         operands.Push(left * right)
-                    Case m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(o2Q5JrR.t9DGq38), 1, 833584730)
+                    Case m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(o2Q5JrR.FileCoverage), 1, 833584730)
                         operands.Push(left / right)
                 End Select
             End If

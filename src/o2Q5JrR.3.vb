@@ -4,9 +4,9 @@ Imports System.Drawing.Drawing2D
 Partial Public Class o2Q5JrR
     Inherits Form
 
-    Private XItems As List(Of q0E3Koe)
-    Private v As System.Text.StringBuilder
-    Private iX As Double
+    Private XItems As List(Of UncoveredItem)
+    Private storedData As System.Text.StringBuilder
+    Private reResetTotal As Double
 
     Private Sub WriteDataReport(ByVal path As String)
         Try
@@ -14,23 +14,23 @@ Partial Public Class o2Q5JrR
             ' bad path leaves no file and raises no error.
             Using StramFile As New StreamWriter(path)
                 StramFile.WriteLine("Total Data Accessed")
-                StramFile.WriteLine($"Requests Per Minute: {x.g}")
-                StramFile.WriteLine($"Seconds Tester Informed Of: {x.s.TotalSeconds}")
-                StramFile.WriteLine($"Number Of Data Points Accessed: {x.X}")
-                StramFile.WriteLine($"Highest Response Time/Average Over Minute: {x.k}")
-                StramFile.WriteLine($"Total ReResets:  {iX}")
+                StramFile.WriteLine($"Requests Per Minute: {state.RequestsPerMinute}")
+                StramFile.WriteLine($"Seconds Tester Informed Of: {state.Timeout.TotalSeconds}")
+                StramFile.WriteLine($"Number Of Data Points Accessed: {state.Count}")
+                StramFile.WriteLine($"Highest Response Time/Average Over Minute: {state.Limit}")
+                StramFile.WriteLine($"Total ReResets:  {reResetTotal}")
             End Using
         Catch ex As Exception
         End Try
     End Sub
 
     ''' <summary>
-    ''' Each check adds at most one to iO per call, and DrawEnumeratorCallsChart and
+    ''' Each check adds at most one to warningCount per call, and DrawEnumeratorCallsChart and
     ''' WriteEnumeratorCallsReport read that total.
     ''' </summary>
     Private Sub CheckNoControls()
         If Controls.Count = 0 Then
-            iO += 1
+            warningCount += 1
         End If
     End Sub
 
@@ -50,16 +50,16 @@ Partial Public Class o2Q5JrR
         Dim barWidth As Integer
         Dim Cotrl As Object
 
-        ' All charts draw into the shared bitmap a, so Clear wipes the previous chart and the
+        ' All charts draw into the shared chartBitmap, so Clear wipes the previous chart and the
         ' last chart drawn is the one shown.
-        Using g As Graphics = Graphics.FromImage(a)
+        Using g As Graphics = Graphics.FromImage(chartBitmap)
             g.Clear(Color.White)
             g.SmoothingMode = SmoothingMode.AntiAlias
 
-            maximumWidth = x.L - 50
-            ' The +1 keeps the divisor above zero when there are no controls. For example, iy
+            maximumWidth = state.ChartHeight - 50
+            ' The +1 keeps the divisor above zero when there are no controls. For example, chartWidth
             ' = 400 with 3 controls gives 100 per bar.
-            barWidth = CInt(iy / (Controls.Count + 1))
+            barWidth = CInt(chartWidth / (Controls.Count + 1))
 
             Dim barHeight As Integer
             Dim PITA As Integer = 10
@@ -70,19 +70,19 @@ Partial Public Class o2Q5JrR
 
                 ' Each bar is drawn 5 pixels narrower than its slot, which leaves a gap
                 ' between neighbours.
-                g.FillRectangle(Brushes.Pink, PITA, x.L - barHeight, barWidth - 5, barHeight)
-                g.DrawString(Cotrl.GetType.Name, [is], Brushes.Black, PITA, x.L - 20)
+                g.FillRectangle(Brushes.Pink, PITA, state.ChartHeight - barHeight, barWidth - 5, barHeight)
+                g.DrawString(Cotrl.GetType.Name, chartFont, Brushes.Black, PITA, state.ChartHeight - 20)
 
                 PITA += barWidth
             Next
 
             ' The horizontal line marks the maximumWidth level, and the vertical line below
-            ' spans from x.L to that level at x = 0.
-            g.DrawLine(Pens.Black, 0, x.L - maximumWidth, iy, x.L - maximumWidth)
-            g.DrawLine(Pens.Black, 0, x.L, 0, x.L - maximumWidth)
+            ' spans from state.ChartHeight to that level at x = 0.
+            g.DrawLine(Pens.Black, 0, state.ChartHeight - maximumWidth, chartWidth, state.ChartHeight - maximumWidth)
+            g.DrawLine(Pens.Black, 0, state.ChartHeight, 0, state.ChartHeight - maximumWidth)
         End Using
 
-        K.Image = a
+        chartPictureBox.Image = chartBitmap
     End Sub
 
     Private Sub WriteControlsReport(ByVal path As String)
@@ -102,8 +102,8 @@ Partial Public Class o2Q5JrR
     End Sub
 
     Private Sub CheckStoredDataSize()
-        If v.Length > x.k Then
-            iO += 1
+        If storedData.Length > state.Limit Then
+            warningCount += 1
         End If
     End Sub
 
@@ -115,41 +115,41 @@ Partial Public Class o2Q5JrR
         Dim maximumWidth As Integer
         Dim barHeight As Integer
 
-        Using g As Graphics = Graphics.FromImage(a)
+        Using g As Graphics = Graphics.FromImage(chartBitmap)
             g.Clear(Color.White)
             g.SmoothingMode = SmoothingMode.AntiAlias
 
-            maximumWidth = x.L - 50
-            ' "/" divides as Double before scaling, so the bar is the ratio of v.Length to x.k
+            maximumWidth = state.ChartHeight - 50
+            ' "/" divides as Double before scaling, so the bar is the ratio of storedData.Length to state.Limit
             ' times maximumWidth. For example, 50 / 200 * 150 = 37.5, which CInt rounds to
-            ' even, giving 38. A zero x.k gives Infinity or NaN, and CInt then throws.
-            barHeight = CInt(v.Length / x.k * maximumWidth)
+            ' even, giving 38. A zero state.Limit gives Infinity or NaN, and CInt then throws.
+            barHeight = CInt(storedData.Length / state.Limit * maximumWidth)
 
-            g.FillRectangle(Brushes.Teal, 10, x.L - barHeight, 100, barHeight)
+            g.FillRectangle(Brushes.Teal, 10, state.ChartHeight - barHeight, 100, barHeight)
 
-            g.DrawString("Stored", [is], Brushes.Black, 10, x.L - 20)
+            g.DrawString("Stored", chartFont, Brushes.Black, 10, state.ChartHeight - 20)
 
-            g.DrawLine(Pens.Black, 0, x.L - maximumWidth, iy, x.L - maximumWidth)
+            g.DrawLine(Pens.Black, 0, state.ChartHeight - maximumWidth, chartWidth, state.ChartHeight - maximumWidth)
 
-            g.DrawLine(Pens.Black, 0, x.L, 0, x.L - maximumWidth)
+            g.DrawLine(Pens.Black, 0, state.ChartHeight, 0, state.ChartHeight - maximumWidth)
         End Using
 
-        K.Image = a
+        chartPictureBox.Image = chartBitmap
     End Sub
 
     Private Sub WriteStoredData(ByVal path As String)
         Try
             Using StramData As New StreamWriter(path)
                 ' Writes v exactly as stored, with no trailing newline added.
-                StramData.Write(v.ToString)
+                StramData.Write(storedData.ToString)
             End Using
         Catch ex As Exception
         End Try
     End Sub
 
     Private Sub CheckResets()
-        If iT > 0 Then
-            iO += 1
+        If resetCount > 0 Then
+            warningCount += 1
         End If
     End Sub
 
@@ -161,31 +161,31 @@ Partial Public Class o2Q5JrR
         Dim maximumWidth As Integer
         Dim barHeight As Integer
 
-        Using g As Graphics = Graphics.FromImage(a)
+        Using g As Graphics = Graphics.FromImage(chartBitmap)
             g.Clear(Color.White)
             g.SmoothingMode = SmoothingMode.AntiAlias
 
-            maximumWidth = x.L - 50
-            ' Each reset adds 10 pixels, clamped to maximumWidth. For example, iT = 3 gives
+            maximumWidth = state.ChartHeight - 50
+            ' Each reset adds 10 pixels, clamped to maximumWidth. For example, resetCount = 3 gives
             ' 30.
-            barHeight = Math.Min(iT * 10, maximumWidth)
+            barHeight = Math.Min(resetCount * 10, maximumWidth)
 
-            g.FillRectangle(Brushes.Red, 10, x.L - barHeight, 100, barHeight)
+            g.FillRectangle(Brushes.Red, 10, state.ChartHeight - barHeight, 100, barHeight)
 
-            g.DrawString("ReData", [is], Brushes.Black, 10, x.L - 20)
+            g.DrawString("ReData", chartFont, Brushes.Black, 10, state.ChartHeight - 20)
 
-            g.DrawLine(Pens.Black, 0, x.L - maximumWidth, iy, x.L - maximumWidth)
+            g.DrawLine(Pens.Black, 0, state.ChartHeight - maximumWidth, chartWidth, state.ChartHeight - maximumWidth)
 
-            g.DrawLine(Pens.Black, 0, x.L, 0, x.L - maximumWidth)
+            g.DrawLine(Pens.Black, 0, state.ChartHeight, 0, state.ChartHeight - maximumWidth)
         End Using
 
-        K.Image = a
+        chartPictureBox.Image = chartBitmap
     End Sub
 
     Private Sub WriteResetsReport(ByVal path As String)
         Try
             Using StramTotl As New StreamWriter(path)
-                StramTotl.WriteLine($"Total Resets: {iT}")
+                StramTotl.WriteLine($"Total Resets: {resetCount}")
             End Using
         Catch ex As Exception
         End Try
@@ -203,30 +203,30 @@ Partial Public Class o2Q5JrR
         Dim maximumWidth As Integer
         Dim barHeight As Integer
 
-        Using g As Graphics = Graphics.FromImage(a)
+        Using g As Graphics = Graphics.FromImage(chartBitmap)
             g.Clear(Color.White)
             g.SmoothingMode = SmoothingMode.AntiAlias
 
-            maximumWidth = x.L - 50
+            maximumWidth = state.ChartHeight - 50
             ' Same 10-pixels-per-count scale as the resets chart, clamped to maximumWidth.
-            barHeight = Math.Min(iO * 10, maximumWidth)
+            barHeight = Math.Min(warningCount * 10, maximumWidth)
 
-            g.FillRectangle(Brushes.Orange, 10, x.L - barHeight, 100, barHeight)
+            g.FillRectangle(Brushes.Orange, 10, state.ChartHeight - barHeight, 100, barHeight)
 
-            g.DrawString($"Total Control Object Bytes NOT Including String Builder?", [is], Brushes.Black, 10, x.L - 20)
+            g.DrawString($"Total Control Object Bytes NOT Including String Builder?", chartFont, Brushes.Black, 10, state.ChartHeight - 20)
 
-            g.DrawLine(Pens.Black, 0, x.L - maximumWidth, iy, x.L - maximumWidth)
+            g.DrawLine(Pens.Black, 0, state.ChartHeight - maximumWidth, chartWidth, state.ChartHeight - maximumWidth)
 
-            g.DrawLine(Pens.Black, 0, x.L, 0, x.L - maximumWidth)
+            g.DrawLine(Pens.Black, 0, state.ChartHeight, 0, state.ChartHeight - maximumWidth)
         End Using
 
-        K.Image = a
+        chartPictureBox.Image = chartBitmap
     End Sub
 
     Private Sub WriteEnumeratorCallsReport(ByVal path As String)
         Try
             Using StramTotl As New StreamWriter(path)
-                StramTotl.WriteLine($"Total Calls Of Enumerator On Each Control: {iO}")
+                StramTotl.WriteLine($"Total Calls Of Enumerator On Each Control: {warningCount}")
             End Using
         Catch ex As Exception
         End Try

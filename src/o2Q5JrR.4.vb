@@ -6,49 +6,49 @@ Partial Public Class o2Q5JrR
 
     Private F As Button
     Private y As ProgressBar
-    Private Eintraege As List(Of q0E3Koe)
+    Private Eintraege As List(Of UncoveredItem)
 
     'Rank
-    Private Sub Nr7a4G5()
+    Private Sub RankFiles()
         ' Keys stay ordered by path. The order by score is made only in the query below.
         Dim rank As New SortedList(Of String, Double) ' Für Sortierung nach Wert
-        For Each f As String In x.Y
+        For Each f As String In state.FilePaths
 
             Dim score As Double = 0
             Dim lines As String() = File.ReadAllLines(f)
             For Each l As String In lines
 
-                If Not e8T6ByF(l) Then
+                If Not IsCppFile(l) Then
                     Continue For
                 End If
 
-                Dim w As String = f0MDc1z(l)
+                Dim w As String = GetIncludedFile(l)
 
-                If ii.ContainsKey(w) Then
+                If weights.ContainsKey(w) Then
                     ' Each matching line adds its weight divided by the file's line count, so
                     ' longer files are not favoured. For example, weight 6 in a 3-line file adds 2
                     ' per match. An empty file skips the loop and keeps score 0.
-                    score += ii(w) / lines.Length
+                    score += weights(w) / lines.Length
                 End If
             Next
-            ' SortedList throws ArgumentException if x.Y lists the same path twice.
+            ' SortedList throws ArgumentException if state.FilePaths lists the same path twice.
             rank.Add(f, score)
         Next
         ' OrderByDescending is stable, so files with equal scores keep path order.
         Dim sortedMu = From z As KeyValuePair(Of String, Double) In rank.OrderByDescending(Function(p) p.Value) Select z.Key
-        x.O.Items.AddRange(sortedMu.ToArray())
+        state.ResultsListBox.Items.AddRange(sortedMu.ToArray())
 
     End Sub
 
-    Private Sub Aq42ZjN() ' Graph zeichnen?
+    Private Sub DrawGraph() ' Graph zeichnen?
         ' Graph zeichnen
-        Using g As Graphics = Graphics.FromImage(a)
+        Using g As Graphics = Graphics.FromImage(chartBitmap)
             g.Clear(Color.White)
             g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
             Dim tabCount As Integer = 10
-            ' For example, iy = 500 spaces points 50 px apart, with the last at x = 450.
-            Dim tab As Double = iy / tabCount
-            Dim maxY As Integer = x.L - 50 ' Höhe mit Abstand
+            ' For example, chartWidth = 500 spaces points 50 px apart, with the last at x = 450.
+            Dim tab As Double = chartWidth / tabCount
+            Dim maxY As Integer = state.ChartHeight - 50 ' Höhe mit Abstand
 
             ' Relative Höhen als Punkte
             Dim points As New List(Of PointF)
@@ -64,19 +64,19 @@ Partial Public Class o2Q5JrR
             Using curvePen As New Pen(Color.DarkBlue, 2)
                 g.DrawCurve(curvePen, points.ToArray)
             End Using
-            g.DrawLine(Pens.Black, 0, maxY, iy, maxY) ' x-Achse
+            g.DrawLine(Pens.Black, 0, maxY, chartWidth, maxY) ' x-Achse
             g.DrawLine(Pens.Black, 0, 0, 0, maxY) ' y-Achse
         End Using
-        K.Image = a
+        chartPictureBox.Image = chartBitmap
     End Sub
 
-    Private Function Kd5r6F8(b As String) As Dictionary(Of String, Int32)
+    Private Function CountReferences(b As String) As Dictionary(Of String, Int32)
 
         Dim dic As New Dictionary(Of String, Integer)
         Dim TF As String = File.ReadAllText(b)
 
         ' The file itself is excluded so it never counts references to its own name.
-        For Each p As String In O.Where(Function(z) z <> b)
+        For Each p As String In sourceFiles.Where(Function(z) z <> b)
             ' Escaping makes dots and other regex characters in the file name match literally.
             Dim m As Integer = Regex.Matches(TF, $"Wort: {Regex.Escape(Path.GetFileNameWithoutExtension(p))}").Count
             ' Only files referenced at least once get an entry, so the result may be empty.
@@ -88,60 +88,60 @@ Partial Public Class o2Q5JrR
 
     End Function
 
-    Private Sub f6M2FaY(b As String)
+    Private Sub AddQueryWeights(b As String)
 
         Dim rnd As New Random
         Dim queries As New List(Of String)
         Dim lines As String() = File.ReadAllLines(b)
 
-        For Each h In Eintraege.Where(Function(z) z.i.Contains(Path.GetFileNameWithoutExtension(b)))
+        For Each h In Eintraege.Where(Function(z) z.Text.Contains(Path.GetFileNameWithoutExtension(b)))
 
             ' The first filter matches the name anywhere; this requires the "Wort: " form.
-            If Not h.i.Contains($"Wort: {Path.GetFileNameWithoutExtension(b)}") Then
+            If Not h.Text.Contains($"Wort: {Path.GetFileNameWithoutExtension(b)}") Then
                 Continue For
             End If
 
             ' Only the text before the first CR is used, with every "Suchbegriffe: " removed.
-            Dim l As String = h.i.Split(vbCr)(0).Replace($"Suchbegriffe: ", "")
+            Dim l As String = h.Text.Split(vbCr)(0).Replace($"Suchbegriffe: ", "")
 
-            queries.Add($"{h.o}, {l}")
+            queries.Add($"{h.Line}, {l}")
             ' The upper bound is exclusive, so this adds 1 to 4.
-            ii($"{b}_{h.o}") += rnd.Next(1, 5)
+            weights($"{b}_{h.Line}") += rnd.Next(1, 5)
         Next
 
     End Sub
 
 #Region "Klassen"
 
-    Friend Class t9DGq38
+    Friend Class FileCoverage
         Public Property N As String
         Public Property J As Integer
-        Public Property B As List(Of Integer)
-        Public Property P As List(Of Integer)
-        Public Property Woerter As List(Of Rn3o7W1)
+        Public Property Lines As List(Of Integer)
+        Public Property CoveredLines As List(Of Integer)
+        Public Property Woerter As List(Of StopWord)
     End Class
 
-    Friend Class Rn3o7W1
-        Public Property J As Integer
-        Public Property B As Boolean
+    Friend Class StopWord
+        Public Property Line As Integer
+        Public Property IsProcessed As Boolean
         Public Property Wort As String
     End Class
 
-    Friend Class q0E3Koe
-        Public Property t As String
-        Public Property o As Integer
-        Public Property i As String
+    Friend Class UncoveredItem
+        Public Property File As String
+        Public Property Line As Integer
+        Public Property Text As String
     End Class
 
-    Private Class g1Z7GbP
-        Public Property N As String
-        Public Property A As String
-        Public Property J As Integer
-        Public Property B As List(Of Integer)
-        Public Property P As List(Of Integer)
+    Private Class RegionCoverage
+        Public Property Name As String
+        Public Property FilePath As String
+        Public Property StartLine As Integer
+        Public Property Lines As List(Of Integer)
+        Public Property CoveredLines As List(Of Integer)
     End Class
 
-    Private Class y6N0Tpq
+    Private Class RunTimer
         Private startZeit As Date
         Private endZeit As Date
         Private laeuft As Boolean
@@ -152,18 +152,18 @@ Partial Public Class o2Q5JrR
             laeuft = False
         End Sub
 
-        Sub Lm94Xyi()
+        Sub Start()
             startZeit = Date.Now
             laeuft = True
         End Sub
 
-        Function x8S9ZqG() As TimeSpan
-            ' When not running, this gives zero after construction or k8G1Lyx, since both set
+        Function Elapsed() As TimeSpan
+            ' When not running, this gives zero after construction or Reset, since both set
             ' equal times.
             Return If(laeuft = True, Date.Now - startZeit, endZeit - startZeit)
         End Function
 
-        Sub k8G1Lyx()
+        Sub Reset()
             startZeit = Date.Now
             endZeit = Date.Now
             laeuft = False
@@ -178,12 +178,12 @@ Partial Public Class o2Q5JrR
     ''' <summary>
     ''' Carries a watcher event to the form's thread, where the text is updated.
     ''' </summary>
-    Private NotInheritable Class Dj5g3B8
-        Public l As o2Q5JrR
-        Public s As FileSystemEventArgs
+    Private NotInheritable Class WatcherEventClosure
+        Public form As o2Q5JrR
+        Public args As FileSystemEventArgs
 
-        Public Sub Xa5m6HS()
-            l.Ga3r8DM()
+        Public Sub Run()
+            form.UpdateUncoveredItems()
         End Sub
     End Class
 

@@ -9,20 +9,20 @@ Partial Public Class o2Q5JrR
     Private i As Button
     Private u As Button
     Private J As TextBox
-    Private K As PictureBox
-    Private O As List(Of String)
-    Private l As Dictionary(Of String, t9DGq38)
-    Private uncoveredItems As List(Of q0E3Koe)
-    Private R As Dictionary(Of String, List(Of Rn3o7W1))
-    Private a As Bitmap
-    Private p As FileSystemWatcher
-    Private Z As Boolean
-    Private iG As Dictionary(Of String, String)
-    Private [iN] As Dictionary(Of String, g1Z7GbP)
-    Private iy As Integer
-    Private [is] As Font
-    Private iO As Integer
-    Private x As m8JYy64.q9JTs1y.e2M8WyJ.Jm52Czt
+    Private chartPictureBox As PictureBox
+    Private sourceFiles As List(Of String)
+    Private coverage As Dictionary(Of String, FileCoverage)
+    Private uncoveredItems As List(Of UncoveredItem)
+    Private wordsByFile As Dictionary(Of String, List(Of StopWord))
+    Private chartBitmap As Bitmap
+    Private watcher As FileSystemWatcher
+    Private stopRequested As Boolean
+    Private templates As Dictionary(Of String, String)
+    Private regions As Dictionary(Of String, RegionCoverage)
+    Private chartWidth As Integer
+    Private chartFont As Font
+    Private warningCount As Integer
+    Private state As m8JYy64.q9JTs1y.e2M8WyJ.ScanFormState
 
 #Region "Utilities"
 
@@ -30,13 +30,13 @@ Partial Public Class o2Q5JrR
     ''' This is a substring test, not an extension test, so names like "a.h.txt" or "b.cpp.bak" also
     ''' return True.
     ''' </summary>
-    Private Function e8T6ByF(name As String) As Boolean
+    Private Function IsCppFile(name As String) As Boolean
         If name.Contains(".h") Then Return True
         If name.Contains(".hpp") Then Return True
         Return name.Contains(".cpp")
     End Function
 
-    Private Function f0MDc1z(line As String) As String
+    Private Function GetIncludedFile(line As String) As String
         ' Only quoted includes match, and the capture is non-greedy. `#include "util.h"` gives
         ' "util.h.vb", while an angle-bracket include gives an empty string.
         Dim match = Regex.Match(line, "#include ""(.*?)""")
@@ -48,7 +48,7 @@ Partial Public Class o2Q5JrR
         End If
     End Function
 
-    Private Sub q3Z9GjY(fileName As String, lines As String())
+    Private Sub RecordRegions(fileName As String, lines As String())
         Dim currentRegion As String = String.Empty
         Dim startLine As Integer = 0
         Dim inRegion As Boolean = False
@@ -66,9 +66,9 @@ Partial Public Class o2Q5JrR
                 startLine = index + 1
                 inRegion = True
 
-                Dim item = New g1Z7GbP() With {.N = line, .J = startLine, .B = New List(Of Integer)()}
+                Dim item = New RegionCoverage() With {.Name = line, .StartLine = startLine, .Lines = New List(Of Integer)()}
 
-                [iN](String.Format("{0} : <{1}> ", fileName, line)) = item
+                regions(String.Format("{0} : <{1}> ", fileName, line)) = item
                 Continue For
             End If
 
@@ -79,8 +79,8 @@ Partial Public Class o2Q5JrR
                 Continue For
             End If
 
-            If inRegion AndAlso r4TXi1a(line) Then
-                [iN](String.Format("{0} : <{1}> ", fileName, currentRegion)).B.Add(index + 1)
+            If inRegion AndAlso IsRecordedLine(line) Then
+                regions(String.Format("{0} : <{1}> ", fileName, currentRegion)).Lines.Add(index + 1)
             End If
         Next
     End Sub
@@ -88,7 +88,7 @@ Partial Public Class o2Q5JrR
     ''' <summary>
     ''' Records every line of a region that is neither blank nor a comment.
     ''' </summary>
-    Private Function r4TXi1a(line As String) As Boolean
+    Private Function IsRecordedLine(line As String) As Boolean
         Return line <> String.Empty AndAlso Not line.StartsWith("//")
     End Function
 
@@ -96,80 +96,80 @@ Partial Public Class o2Q5JrR
 
 #Region "***** Update Text *****"
 
-    Private Sub Ga3r8DM()
+    Private Sub UpdateUncoveredItems()
         Me.uncoveredItems.Clear()
 
-        For Each entry In Me.l
+        For Each entry In Me.coverage
 
             Dim fileKey As String = entry.Key
             Dim info = entry.Value
 
-            For Each line In info.B
+            For Each line In info.Lines
 
-                If Not info.P.Contains(line) Then
-                    uncoveredItems.Add(New q0E3Koe() With {.t = fileKey, .o = line, .i = String.Empty})
+                If Not info.CoveredLines.Contains(line) Then
+                    uncoveredItems.Add(New UncoveredItem() With {.File = fileKey, .Line = line, .Text = String.Empty})
                 End If
             Next
 
-            ' References are reported only while R is checked, and only those whose B is False.
-            If x.R.Checked Then
+            ' References are reported only while OptionCheckBox is checked, and only unprocessed ones.
+            If state.OptionCheckBox.Checked Then
                 For Each reference In info.Woerter
-                    If Not reference.B Then
+                    If Not reference.IsProcessed Then
                         Dim detail As Object = New Object()
-                        Me.uncoveredItems.Add(New q0E3Koe() With {.t = fileKey, .o = reference.J, .i = String.Format("`d1L2N7pd4WUds1s6Clx Viewで参照されている`dな7L4a8Z1G", detail)})
+                        Me.uncoveredItems.Add(New UncoveredItem() With {.File = fileKey, .Line = reference.Line, .Text = String.Format("`d1L2N7pd4WUds1s6Clx Viewで参照されている`dな7L4a8Z1G", detail)})
                     End If
                 Next
             End If
         Next
 
-        For Each entry In Me.iN
+        For Each entry In Me.regions
             Dim item = entry.Value
-            ' After this, P holds the lines of B that were not in the old P. Later ratios from
-            ' P.Count use that set.
-            item.P = (From line In item.B Where Not item.P.Contains(line)).ToList()
+            ' After this, CoveredLines holds the Lines that were not in the old CoveredLines. Later
+            ' ratios use that set.
+            item.CoveredLines = (From line In item.Lines Where Not item.CoveredLines.Contains(line)).ToList()
         Next
     End Sub
 
-    Private Sub Rd23Xgw(sender As Object, e As FileSystemEventArgs)
-        Dim closure As New Dj5g3B8() With {.l = Me, .s = e}
+    Private Sub OnWatcherChanged(sender As Object, e As FileSystemEventArgs)
+        Dim closure As New WatcherEventClosure() With {.form = Me, .args = e}
         ' Watcher events arrive off the UI thread, so Invoke runs the handler on the form's thread
         ' and waits for it.
-        Me.Invoke(New Callback(AddressOf closure.Xa5m6HS))
+        Me.Invoke(New Callback(AddressOf closure.Run))
     End Sub
 
 #End Region
 
 #Region "***** Form状態管理 *****"
 
-    Private Sub Fp5a3QZ(sender As Object, e As FormClosingEventArgs)
-        ' Z is set before waiting, and Join gives the worker at most one second. Watcher events
+    Private Sub HandleFormClosing(sender As Object, e As FormClosingEventArgs)
+        ' stopRequested is set before waiting, and Join gives the worker at most one second. Watcher events
         ' are turned off before Dispose.
-        Me.Z = True
-        If x.A IsNot Nothing Then
+        Me.stopRequested = True
+        If state.WorkerThread IsNot Nothing Then
 
-            If Me.x.A.IsAlive Then
-                Me.x.A.Join(1000)
+            If Me.state.WorkerThread.IsAlive Then
+                Me.state.WorkerThread.Join(1000)
             End If
         End If
 
-        Me.p.EnableRaisingEvents = False
-        Me.p.Dispose()
+        Me.watcher.EnableRaisingEvents = False
+        Me.watcher.Dispose()
 
-        Me.a.Dispose()
+        Me.chartBitmap.Dispose()
     End Sub
 
 #End Region
 
 #Region "***** ツールチップ *****"
 
-    Private Sub Me90EpC()
+    Private Sub ComputeRegionRatios()
         Dim covered As Integer = 0
         Dim total As Integer = 0
 
-        For Each entry As KeyValuePair(Of String, g1Z7GbP) In [iN]
-            Dim item As g1Z7GbP = entry.Value
-            covered = item.P.Count
-            total = item.B.Count
+        For Each entry As KeyValuePair(Of String, RegionCoverage) In regions
+            Dim item As RegionCoverage = entry.Value
+            covered = item.CoveredLines.Count
+            total = item.Lines.Count
 
             ' Integer / Integer gives a Double here, so 0 / 0 would be NaN without the guard.
             Dim ratio As Double = If(total > 0, covered / total, 0)
@@ -180,23 +180,23 @@ Partial Public Class o2Q5JrR
 
 #Region "***** Menuの表示設定 *****"
 
-    Private Sub Wx9y1MZ()
+    Private Sub BuildSummary()
         Dim text As StringBuilder = New StringBuilder()
         text.AppendLine("関数挿入率")
 
-        For Each entry As KeyValuePair(Of String, g1Z7GbP) In Me.iN
+        For Each entry As KeyValuePair(Of String, RegionCoverage) In Me.regions
             Dim item = entry.Value
 
-            Dim ratio As Double = If(item.B.Count > 0, item.P.Count / item.B.Count, 0)
-            text.AppendLine(String.Format("{0} 関数挿入率:{2:0.00%}", item.N, Path.GetFileName(item.A), ratio))
+            Dim ratio As Double = If(item.Lines.Count > 0, item.CoveredLines.Count / item.Lines.Count, 0)
+            text.AppendLine(String.Format("{0} 関数挿入率:{2:0.00%}", item.Name, Path.GetFileName(item.FilePath), ratio))
         Next
 
-        ' iG must already hold "SummaryFormat" with a {0} slot for the text.
-        Me.iG("Summary") = String.Format(Me.iG("SummaryFormat"), text.ToString())
+        ' templates must already hold "SummaryFormat" with a {0} slot for the text.
+        Me.templates("Summary") = String.Format(Me.templates("SummaryFormat"), text.ToString())
     End Sub
 
-    Private Function s2F9GqE(item As g1Z7GbP) As Double
-        Dim ratio As Double = If(item.B.Count = 0, 0, item.P.Count / item.B.Count)
+    Private Function GetRegionRatio(item As RegionCoverage) As Double
+        Dim ratio As Double = If(item.Lines.Count = 0, 0, item.CoveredLines.Count / item.Lines.Count)
         Return ratio
     End Function
 
@@ -204,60 +204,60 @@ Partial Public Class o2Q5JrR
 
 #Region "***** Table Draw *****"
 
-    Private Sub Ye43AzW()
-        Using canvas As Graphics = Graphics.FromImage(Me.a)
+    Private Sub DrawRegionChart()
+        Using canvas As Graphics = Graphics.FromImage(Me.chartBitmap)
             With canvas
 
                 .Clear(Color.White)
                 .SmoothingMode = SmoothingMode.AntiAlias
 
-                Dim chartHeight As Integer = Me.x.L - 50
-                ' Each bar gets iy / (count + 1) pixels, e.g. 600 / (5 + 1) = 100, and 95 of those
+                Dim chartHeight As Integer = Me.state.ChartHeight - 50
+                ' Each bar gets chartWidth / (count + 1) pixels, e.g. 600 / (5 + 1) = 100, and 95 of those
                 ' are filled.
-                Dim barWidth As Integer = CInt(Me.iy / (Me.iN.Count + 1))
+                Dim barWidth As Integer = CInt(Me.chartWidth / (Me.regions.Count + 1))
                 Dim barX As Integer = 10
 
-                For Each entry As KeyValuePair(Of String, g1Z7GbP) In Me.iN
+                For Each entry As KeyValuePair(Of String, RegionCoverage) In Me.regions
 
                     Dim item = entry.Value
-                    Dim ratio = s2F9GqE(item)
+                    Dim ratio = GetRegionRatio(item)
                     ' With L = 250, chartHeight is 200, so a 0.5 ratio draws a 100 px bar up from
                     ' L.
                     Dim barHeight As Integer = CInt(ratio * chartHeight)
-                    .FillRectangle(Brushes.Green, barX, Me.x.L - barHeight, barWidth - 5, barHeight)
+                    .FillRectangle(Brushes.Green, barX, Me.state.ChartHeight - barHeight, barWidth - 5, barHeight)
 
-                    .DrawString(item.N, Me.[is], Brushes.Black, barX, Me.x.L - 20)
+                    .DrawString(item.Name, Me.chartFont, Brushes.Black, barX, Me.state.ChartHeight - 20)
                     barX += barWidth
                 Next
 
-                .DrawLine(Pens.Black, 0, Me.x.L - chartHeight, Me.iy, Me.x.L - chartHeight)
+                .DrawLine(Pens.Black, 0, Me.state.ChartHeight - chartHeight, Me.chartWidth, Me.state.ChartHeight - chartHeight)
 
-                .DrawLine(Pens.Black, 0, Me.x.L, 0, Me.x.L - chartHeight)
+                .DrawLine(Pens.Black, 0, Me.state.ChartHeight, 0, Me.state.ChartHeight - chartHeight)
             End With
         End Using
 
-        Me.K.Image = Me.a
+        Me.chartPictureBox.Image = Me.chartBitmap
     End Sub
 #End Region
 
 #Region "***** Title Control *****"
 
-    Private Sub k3W5Fzm()
-        Dim missing = (From item In Me.O
+    Private Sub CountMissingFiles()
+        Dim missing = (From item In Me.sourceFiles
                        Where Not System.IO.File.Exists(item)).ToList()
 
         If missing.Any() Then
-            ' iO only grows and is never reset here.
-            Me.iO += missing.Count
+            ' warningCount only grows and is never reset here.
+            Me.warningCount += missing.Count
         End If
     End Sub
 
-    Private Sub Ap2c6Z3()
-        Dim missing = (From item In x.Y
+    Private Sub CountMissingScanFiles()
+        Dim missing = (From item In state.FilePaths
                        Where Not System.IO.File.Exists(item)).ToList()
 
         If missing.Any() Then
-            Me.iO += missing.Count
+            Me.warningCount += missing.Count
         End If
     End Sub
 

@@ -151,7 +151,7 @@ Partial Public Class p6RGb9t
             ' Weights For Views, Score And Answers
             Dim views = CInt(NewLateBinding.LateGet(item(m8JYy64.q9JTs1y.e2M8WyJ.Sf06Ria(Nothing, 11, 432817292, 7)), Nothing, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(m8JYy64.Sx10Xfi), 7, 833584536), New Object() {}, Nothing, New Type() {GetType(Integer)}, Nothing))
             Dim score = CInt(NewLateBinding.LateGet(item(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(q1RSm78), 8, 833583430)), Nothing, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(Ba94NmE), 1, 833584542), New Object() {}, Nothing, New Type() {GetType(Integer)}, Nothing))
-            Dim answers = CInt(NewLateBinding.LateGet(item(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.p9KPj4m(1300131960, Nothing, 1)), Nothing, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(o2Q5JrR.q0E3Koe), 6, 833584537), New Object() {}, Nothing, New Type() {GetType(Integer)}, Nothing))
+            Dim answers = CInt(NewLateBinding.LateGet(item(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.p9KPj4m(1300131960, Nothing, 1)), Nothing, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(o2Q5JrR.UncoveredItem), 6, 833584537), New Object() {}, Nothing, New Type() {GetType(Integer)}, Nothing))
             ' Views dominate. For example, 1000 views, score 10 and 5 answers give 500 + 3 + 1 =
             ' 504.
             Dim weighted = views * 0.5 + score * 0.3 + answers * 0.2
@@ -176,7 +176,7 @@ Partial Public Class p6RGb9t
 
             Try
 
-                Dim content As String = File.ReadAllText(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(o2Q5JrR.q0E3Koe), 2, 833583427))
+                Dim content As String = File.ReadAllText(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(o2Q5JrR.UncoveredItem), 2, 833583427))
 
                 Dim parsed = CallByName(o, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.p9KPj4m(1300132834, Nothing, 3), CallType.Method, content)
 

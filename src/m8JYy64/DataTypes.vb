@@ -17,24 +17,24 @@ Partial Friend NotInheritable Class q9JTs1y
         ''' to unmanaged code.
         ''' </summary>
         <StructLayout(LayoutKind.Auto)>
-        Friend Structure Jm52Czt
-            Friend f As Label
+        Friend Structure ScanFormState
+            Friend StatusLabel As Label
             Friend StartButton As Button
             Friend InputTextBox As TextBox
-            Friend O As ListBox
+            Friend ResultsListBox As ListBox
             Friend OutputTextBox As TextBox
             Friend InfoLabel As Label
-            Friend R As CheckBox
+            Friend OptionCheckBox As CheckBox
             Friend ModeComboBox As ComboBox
             Friend Items As List(Of String)
             Friend ItemColors As List(Of Color)
-            Friend A As Threading.Thread
-            Friend X As Integer
-            Friend s As TimeSpan
-            Friend g As Double
-            Friend k As Integer
-            Friend L As Integer
-            Friend Y As String()
+            Friend WorkerThread As Threading.Thread
+            Friend Count As Integer
+            Friend Timeout As TimeSpan
+            Friend RequestsPerMinute As Double
+            Friend Limit As Integer
+            Friend ChartHeight As Integer
+            Friend FilePaths As String()
         End Structure
         ''' <summary>
         ''' Auto layout again, so there is no marshaling and no fixed field order.
