@@ -7,7 +7,7 @@ Partial Public Class Yt38
 
     Private Function GetWordEntropy() As Double
         Dim counts As New Dictionary(Of String, Integer)
-        Dim wordRegex As New Regex(e2M8WyJ.d3PEs18.We0t6YQ(GetType(p6RGb9t.i9GAn40), 1, 833584501), RegexOptions.IgnoreCase)
+        Dim wordRegex As New Regex(e2M8WyJ.d3PEs18.We0t6YQ(GetType(p6RGb9t.TermCounter), 1, 833584501), RegexOptions.IgnoreCase)
 
         For Each element As String In document.Lines
             Dim matches As MatchCollection = wordRegex.Matches(element)

@@ -46,7 +46,7 @@ Partial Public Class Yt38
     Public Sub ShowStatistics()
         Console.WriteLine(m8JYy64.q9JTs1y.e2M8WyJ.Sf06Ria(Nothing, 1, 432816264, 3))
         Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(Yy71Z.w2P7), 6, 833584877), statistics.MatchCount))
-        Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(p6RGb9t.f2F0Zki), 6, 833584384), statistics.NestingScore))
+        Console.WriteLine(String.Format(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(p6RGb9t.ScoreComparer), 6, 833584384), statistics.NestingScore))
         Console.WriteLine(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(x1T3D.Eb41B), 7, 833584419))
 
         For Each pair As KeyValuePair(Of String, Integer) In wordCounts

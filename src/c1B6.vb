@@ -224,7 +224,7 @@ Public Class c1B6
     End Function
 
     Public Function IsValidFormat(ByVal input As String) As Boolean
-        Dim pattern As String = m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(p6RGb9t.i9GAn40), 0, 833585063)
+        Dim pattern As String = m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(p6RGb9t.TermCounter), 0, 833585063)
         Return Regex.IsMatch(input, pattern)
     End Function
 

@@ -3,7 +3,7 @@ Imports m8JYy64.q9JTs1y.e2M8WyJ
 
 Partial Public Class p6RGb9t
 
-    Private Function Ea9k4HX(ByVal source As Object) As List(Of String)
+    Private Function ExtractCodeBlocks(ByVal source As Object) As List(Of String)
         Dim result As Object
 
         Dim found As Object = New List(Of String)()
@@ -26,7 +26,7 @@ Partial Public Class p6RGb9t
         Return TryCast(result, List(Of String))
     End Function
 
-    Private Function e2FMq3m(ByVal text As String) As String
+    Private Function FormatWords(ByVal text As String) As String
         Dim result As String
         Dim stopWords As New HashSet(Of String) From {Sf06Ria(Nothing, 14, 432818886, 0), Sf06Ria(text, 7, 432818922, 5), d3PEs18.p9KPj4m(1300132322, Nothing, 1), Sf06Ria(text, 10, 432818820, 7), Sf06Ria(Nothing, 3, 432818878, 1), Sf06Ria(text, 3, 432818865, 1), d3PEs18.p9KPj4m(1300132105, Nothing, 1), Sf06Ria(text, 5, 432818850, 2), Sf06Ria(Nothing, 7, 432818773, 6)}
         Dim words As String() = Regex.Split(text.ToLower(), Sf06Ria(Nothing, 14, 432818752, 8))
@@ -54,7 +54,7 @@ Partial Public Class p6RGb9t
     ''' Returns the first non-null result. Exceptions and Nothing both count as a failed attempt. If
     ''' maxAttempts is zero or less, the action is never called and the result is Nothing.
     ''' </summary>
-    Private Function Fc8p5DC(ByVal action As Func(Of Object), ByVal maxAttempts As Integer) As Object
+    Private Function Retry(ByVal action As Func(Of Object), ByVal maxAttempts As Integer) As Object
         Dim result As Object
         Dim attempt As Integer = 0
 
@@ -85,27 +85,27 @@ Partial Public Class p6RGb9t
         Return result
     End Function
 
-    Private Function j5YWn31(ByVal items As List(Of Object)) As List(Of Object)
+    Private Function RankItems(ByVal items As List(Of Object)) As List(Of Object)
         Dim result As Object
         Dim ranked As Object = New List(Of Object)()
 
         For Each item As Object In items
-            Dim score As Double = c2T1Cik(item)
+            Dim score As Double = GetScore(item)
 
             CallByName(ranked, d3PEs18.p9KPj4m(1300135923, Nothing, 7), CallType.Method, item)
         Next
 
-        result = DirectCast(CallByName(CallByName(ranked, d3PEs18.p9KPj4m(1300135922, Nothing, 8), CallType.Get, Function(entry) o9XDz04(entry)), d3PEs18.We0t6YQ(GetType(b6F1Bsr), 7, 833582946), CallType.Get), List(Of Object))
+        result = DirectCast(CallByName(CallByName(ranked, d3PEs18.p9KPj4m(1300135922, Nothing, 8), CallType.Get, Function(entry) GetSortKey(entry)), d3PEs18.We0t6YQ(GetType(b6F1Bsr), 7, 833582946), CallType.Get), List(Of Object))
         Return DirectCast(result, List(Of Object))
     End Function
 
-    Private Function Sn3c7RH(ByVal query As String, ByVal candidates As List(Of Object)) As List(Of Object)
+    Private Function FindSimilar(ByVal query As String, ByVal candidates As List(Of Object)) As List(Of Object)
         Dim result As Object
         Dim scores As Object = New List(Of Object)()
 
         For Each candidate As Object In candidates
             Dim name As String = candidate(d7L5Qsm.Fw43Xis(5, 1171305166, query, 8)).ToString().ToLower()
-            Dim similarity As Integer = f1Z7HjE(query.ToLower(), name)
+            Dim similarity As Integer = GetSimilarity(query.ToLower(), name)
             ' A zero similarity means the name was outside the edit-distance limit, so that
             ' candidate is skipped.
             Dim isMatch As Boolean = similarity > 0
@@ -114,8 +114,8 @@ Partial Public Class p6RGb9t
             End If
         Next
 
-        Dim filtered As Object = CallByName(scores, d7L5Qsm.Fw43Xis(1, 1171307796, Nothing, 12), CallType.Get, Function(score) r4E9YnK(score))
-        result = DirectCast(CallByName(CallByName(filtered, d3PEs18.p9KPj4m(1300135928, Nothing, 2), CallType.Get, Function(score) k5EQj49(score)), d3PEs18.We0t6YQ(GetType(Ci76Wcy.t0R3Kny), 7, 833582946), CallType.Get), List(Of Object))
+        Dim filtered As Object = CallByName(scores, d7L5Qsm.Fw43Xis(1, 1171307796, Nothing, 12), CallType.Get, Function(score) IsPositive(score))
+        result = DirectCast(CallByName(CallByName(filtered, d3PEs18.p9KPj4m(1300135928, Nothing, 2), CallType.Get, Function(score) Negate(score)), d3PEs18.We0t6YQ(GetType(Ci76Wcy.t0R3Kny), 7, 833582946), CallType.Get), List(Of Object))
         Return DirectCast(result, List(Of Object))
     End Function
 
@@ -125,7 +125,7 @@ Partial Public Class p6RGb9t
     ''' otherwise. For "search" and "serch", the distance is 1 and the limit is 1.8, so it returns
     ''' 99. Two empty strings return 100.
     ''' </summary>
-    Private Function f1Z7HjE(ByVal source As String, ByVal target As String) As Integer
+    Private Function GetSimilarity(ByVal source As String, ByVal target As String) As Integer
 
         Dim sourceLength As Integer = source.Length
         Dim targetLength As Integer = target.Length
@@ -175,14 +175,14 @@ Partial Public Class p6RGb9t
         End If
     End Function
 
-    Private Function Ba8o4JY(ByVal items As List(Of Object)) As Dictionary(Of Object, Double)
+    Private Function ScoreItems(ByVal items As List(Of Object)) As Dictionary(Of Object, Double)
         Dim result As Object
         Dim scores As Object = New Dictionary(Of Object, Double)()
 
         For Each item As Object In items
             Dim text As String = item(d7L5Qsm.Fw43Xis(3, 1171305160, Nothing, 9)).ToString().ToLower()
-            Dim firstHits As Integer = Pe1b4D7(text, New String() {d3PEs18.p9KPj4m(1300135487, Nothing, 8), d3PEs18.p9KPj4m(1300135461, Nothing, 5), d3PEs18.p9KPj4m(1300135457, Nothing, 7), d3PEs18.p9KPj4m(1300135568, Nothing, 8)})
-            Dim secondHits As Integer = Pe1b4D7(text, New String() {d7L5Qsm.Fw43Xis(1, 1171308393, Nothing, 4), d7L5Qsm.Fw43Xis(0, 1171308299, Nothing, 4), Sf06Ria(Nothing, 4, 432818884, 2), d7L5Qsm.Fw43Xis(4, 1171308293, Nothing, 1)})
+            Dim firstHits As Integer = CountTerms(text, New String() {d3PEs18.p9KPj4m(1300135487, Nothing, 8), d3PEs18.p9KPj4m(1300135461, Nothing, 5), d3PEs18.p9KPj4m(1300135457, Nothing, 7), d3PEs18.p9KPj4m(1300135568, Nothing, 8)})
+            Dim secondHits As Integer = CountTerms(text, New String() {d7L5Qsm.Fw43Xis(1, 1171308393, Nothing, 4), d7L5Qsm.Fw43Xis(0, 1171308299, Nothing, 4), Sf06Ria(Nothing, 4, 432818884, 2), d7L5Qsm.Fw43Xis(4, 1171308293, Nothing, 1)})
             ' The "+ 1" keeps the divisor nonzero when there are no hits at all. The result stays
             ' strictly between -1 and 1. For example, 3 and 1 hits give 2 / 5 = 0.4.
             Dim score As Double = (firstHits - secondHits) / (firstHits + secondHits + 1)
@@ -195,28 +195,28 @@ Partial Public Class p6RGb9t
         Return DirectCast(result, Dictionary(Of Object, Double))
     End Function
 
-    Private Function Pe1b4D7(ByVal text As String, ByVal terms As String()) As Integer
+    Private Function CountTerms(ByVal text As String, ByVal terms As String()) As Integer
 
-        Dim closure = New i9GAn40 With {.j = text}
+        Dim closure = New TermCounter With {.Text = text}
 
-        Return terms.Sum(AddressOf closure.Ca30Ago)
+        Return terms.Sum(AddressOf closure.CountHits)
     End Function
 
     ' The ranking's score of one item, its sort key (highest score first) and the filter and sort
     ' key of the similarity scores.
-    Private Function c2T1Cik(ByVal item As Object) As Double
-        Return Ba8o4JY(New List(Of Object) From {item})(item)
+    Private Function GetScore(ByVal item As Object) As Double
+        Return ScoreItems(New List(Of Object) From {item})(item)
     End Function
 
-    Private Function o9XDz04(ByVal entry As Object) As Double
-        Return -c2T1Cik(entry)
+    Private Function GetSortKey(ByVal entry As Object) As Double
+        Return -GetScore(entry)
     End Function
 
-    Private Function r4E9YnK(ByVal score As Object) As Boolean
+    Private Function IsPositive(ByVal score As Object) As Boolean
         Return score > 0
     End Function
 
-    Private Function k5EQj49(ByVal score As Object) As Object
+    Private Function Negate(ByVal score As Object) As Object
         Return -score
     End Function
 
@@ -229,22 +229,22 @@ Partial Public Class p6RGb9t
     ''' <summary>
     ''' Sorts the scored items by their weighted score, highest first.
     ''' </summary>
-    Friend NotInheritable Class f2F0Zki
-        Friend Shared ReadOnly bp As New f2F0Zki
+    Friend NotInheritable Class ScoreComparer
+        Friend Shared ReadOnly Instance As New ScoreComparer
 
-        Friend Function z9SJm60(ByVal a As Object, ByVal b As Object) As Integer
+        Friend Function Compare(ByVal a As Object, ByVal b As Object) As Integer
             Return CDbl(b(Sf06Ria(Nothing, 7, 432817361, 4))).CompareTo(CDbl(a(Sf06Ria(Nothing, 7, 432817361, 4))))
         End Function
     End Class
 
     ''' <summary>
-    ''' Counts the hits of a term in the text j.
+    ''' Counts the hits of a term in Text.
     ''' </summary>
-    Friend NotInheritable Class i9GAn40
-        Friend j As String
+    Friend NotInheritable Class TermCounter
+        Friend Text As String
 
-        Friend Function Ca30Ago(ByVal term As String) As Integer
-            Return Regex.Matches(j, Regex.Escape(term)).Count
+        Friend Function CountHits(ByVal term As String) As Integer
+            Return Regex.Matches(Text, Regex.Escape(term)).Count
         End Function
     End Class
 End Class

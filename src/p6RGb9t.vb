@@ -6,18 +6,18 @@ Imports Microsoft.VisualBasic.CompilerServices
 Partial Public Class p6RGb9t
 
     ' StackOverflowHandler Class For Handling StackOverflow API
-    Private Const A As String = "stackoverflow"
-    Private Const J As String = "StackOverflowCache.json"
-    Private Const i As String = "StackLinkLog.txt"
+    Private Const SiteName As String = "stackoverflow"
+    Private Const CacheFileName As String = "StackOverflowCache.json"
+    Private Const LogFileName As String = "StackLinkLog.txt"
 
     ' JSON Parser For API Responses And Cache
-    Private ReadOnly o As Object
+    Private ReadOnly jsonParser As Object
 
     ' Code Cache For Already Downloaded Codes
-    Private Shared x As New Dictionary(Of String, List(Of Object))
+    Private Shared codeCache As New Dictionary(Of String, List(Of Object))
 
     ' HTTP Client For Making Web Requests
-    Private Shared ReadOnly t As HttpClient = New HttpClient
+    Private Shared ReadOnly client As HttpClient = New HttpClient
 
     Private apiSettings As m8JYy64.q9JTs1y.e2M8WyJ.i3LPj5a = New m8JYy64.q9JTs1y.e2M8WyJ.i3LPj5a
 
@@ -28,19 +28,19 @@ Partial Public Class p6RGb9t
         Dim links = New List(Of String)
 
         ' Extract Keywords From Text
-        Dim keywords = r1F5AdQ(pageText)
+        Dim keywords = ExtractKeywords(pageText)
         ' No keywords means no API call and nothing cached, so an empty list comes back.
         If (String.IsNullOrEmpty(keywords)) Then
             Return links
         End If
 
         ' Check If Codes Already Been Found Before
-        If x.ContainsKey(keywords) Then
+        If codeCache.ContainsKey(keywords) Then
 
             ' A cache hit returns links in their cached, sorted order without any request or file
             ' write. The key is the joined keyword string, so the same words found in a different
             ' order miss the cache.
-            For Each cachedItem In x(keywords)
+            For Each cachedItem In codeCache(keywords)
                 links.Add(cachedItem(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.p9KPj4m(1300132333, Nothing, 5)).ToString)
             Next
 
@@ -49,7 +49,7 @@ Partial Public Class p6RGb9t
         End If
 
         ' Query StackOverflow API
-        Dim response = b3ETm0e(keywords)
+        Dim response = QueryApi(keywords)
         If (Not (response Is Nothing)) Then
 
             ' A response without this member gives an empty list and caches nothing, so the next
@@ -59,7 +59,7 @@ Partial Public Class p6RGb9t
             End If
 
             ' Parse JSON Response To Objects
-            Dim items = Xr23JpW(response(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(Yy71Z.w2P7), 6, 833584028)))
+            Dim items = ParseItems(response(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(Yy71Z.w2P7), 6, 833584028)))
 
             ' Collect Links Of Parsed Items
             For Each item In items
@@ -68,9 +68,9 @@ Partial Public Class p6RGb9t
 
             ' This dictionary is shared by every instance, and a new result replaces any earlier
             ' entry for the key.
-            x(keywords) = items
+            codeCache(keywords) = items
 
-            i3ZRc6t()
+            WriteCache()
 
             Return links
 
@@ -82,7 +82,7 @@ Partial Public Class p6RGb9t
     End Function
 
     ' Extract Matching Keywords From Text
-    Private Function r1F5AdQ(ByVal source As String) As String
+    Private Function ExtractKeywords(ByVal source As String) As String
 
         Dim result As Object
         ' Matches Found Storage
@@ -108,7 +108,7 @@ Partial Public Class p6RGb9t
     End Function
 
     ' Query StackOverflow API
-    Private Function b3ETm0e(ByVal keywords As String) As Object
+    Private Function QueryApi(ByVal keywords As String) As Object
 
         Dim result As Object
 
@@ -117,7 +117,7 @@ Partial Public Class p6RGb9t
             Dim url = String.Format(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.p9KPj4m(1300131890, Nothing, 7), apiSettings.N, keywords, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.p9KPj4m(1300131915, Nothing, 2))
             ' Result blocks the calling thread until the request ends. Its failures arrive wrapped
             ' in an AggregateException, which the Catch below handles.
-            Dim response = t.GetAsync(url).Result
+            Dim response = client.GetAsync(url).Result
 
             ' A non-success status is treated like any other failure.
             If (Not response.IsSuccessStatusCode) Then
@@ -126,7 +126,7 @@ Partial Public Class p6RGb9t
             End If
 
             Dim content As String = response.Content.ReadAsStringAsync().Result
-            result = CallByName(o, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.p9KPj4m(1300132834, Nothing, 3), CallType.Method, content)
+            result = CallByName(jsonParser, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.p9KPj4m(1300132834, Nothing, 3), CallType.Method, content)
 
         Catch ex As Exception
 
@@ -139,7 +139,7 @@ Partial Public Class p6RGb9t
     End Function
 
     ' Parse JSON String To StackOverflow API Class
-    Private Function Xr23JpW(ByVal source As Object) As List(Of Object)
+    Private Function ParseItems(ByVal source As Object) As List(Of Object)
 
         Dim result As Object
         ' Add Weighted Score To Each Item, Then Sort
@@ -161,7 +161,7 @@ Partial Public Class p6RGb9t
         Next
 
         ' List.Sort is not stable, so items with equal keys may change order.
-        scored.Sort(AddressOf f2F0Zki.bp.z9SJm60)
+        scored.Sort(AddressOf ScoreComparer.Instance.Compare)
 
         result = scored
 
@@ -170,7 +170,7 @@ Partial Public Class p6RGb9t
     End Function
 
     ' Read Code Cache
-    Private Sub Rr61Fyw()
+    Private Sub ReadCache()
 
         If File.Exists(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(x1T3D.Eb41B), 4, 833583429)) Then
 
@@ -178,14 +178,14 @@ Partial Public Class p6RGb9t
 
                 Dim content As String = File.ReadAllText(m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(o2Q5JrR.UncoveredItem), 2, 833583427))
 
-                Dim parsed = CallByName(o, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.p9KPj4m(1300132834, Nothing, 3), CallType.Method, content)
+                Dim parsed = CallByName(jsonParser, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.p9KPj4m(1300132834, Nothing, 3), CallType.Method, content)
 
                 Dim entries = CType(parsed, IEnumerable)
                 For Each entry In entries
                     Dim key = CallByName(entry, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(s7HEx5p.Ys9k0WR.m6H2S), 5, 833583462), CallType.Get)
                     ' Later entries overwrite earlier ones with the same key. A failure stops
                     ' loading but keeps the entries already read.
-                    x(CStr(key)) = CType(NewLateBinding.LateGet(CallByName(entry, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(s7HEx5p.Ys9k0WR.Bn12X), 5, 833584538), CallType.Get), Nothing, m8JYy64.q9JTs1y.e2M8WyJ.Sf06Ria(Nothing, 8, 432817615, 2), New Object() {}, Nothing, New Type() {GetType(List(Of Object))}, Nothing), List(Of Object))
+                    codeCache(CStr(key)) = CType(NewLateBinding.LateGet(CallByName(entry, m8JYy64.q9JTs1y.e2M8WyJ.d3PEs18.We0t6YQ(GetType(s7HEx5p.Ys9k0WR.Bn12X), 5, 833584538), CallType.Get), Nothing, m8JYy64.q9JTs1y.e2M8WyJ.Sf06Ria(Nothing, 8, 432817615, 2), New Object() {}, Nothing, New Type() {GetType(List(Of Object))}, Nothing), List(Of Object))
                 Next
 
             Catch ex As Exception
@@ -196,7 +196,7 @@ Partial Public Class p6RGb9t
     End Sub
 
     ' Write Code Cache
-    Private Sub i3ZRc6t()
+    Private Sub WriteCache()
 
         ' Write failures are ignored, leaving the memory cache as the only copy.
         Try
