@@ -148,7 +148,8 @@ Partial Public Class Ci76Wcy
     Friend Class Zf0g6PD : End Class
 
     ''' <summary>
-    ''' The vector helper of the render context, bound late as N. The render loop reads its Origin.
+    ''' The vector helper of the render context, bound late as Vectors. The render loop reads its
+    ''' Origin.
     ''' </summary>
     Public Class VectorMath
 

@@ -5,7 +5,7 @@ Public Class Ci76Wcy
 
 #Region "Variables"
 
-    Private ReadOnly _renderContext As New m8JYy64.q9JTs1y.e2M8WyJ.d7L5Qsm.Ld82ZtM()
+    Private ReadOnly _renderContext As New m8JYy64.q9JTs1y.e2M8WyJ.d7L5Qsm.RenderContext()
     Private Width As Integer = 1920
     Private Height As Integer = 1080
     Private ReadOnly _objects As New List(Of Zf7r6T9)
@@ -15,10 +15,10 @@ Public Class Ci76Wcy
     Public Sub New()
         ' VB array bounds are upper bounds, so this holds (Width + 1) × (Height + 1) elements. The
         ' loops touch only 0 to Width - 1 and 0 to Height - 1.
-        _renderContext.G = New Color(Width, Height) {}
+        _renderContext.Pixels = New Color(Width, Height) {}
         ' This sets the degree of parallelism used by ProcessParallel.
-        _renderContext.i = Environment.ProcessorCount
-        _renderContext.N = New VectorMath()
+        _renderContext.Parallelism = Environment.ProcessorCount
+        _renderContext.Vectors = New VectorMath()
     End Sub
 
 #End Region
@@ -33,7 +33,7 @@ Public Class Ci76Wcy
     End Sub
     Private Sub SetObjects()
         Console.WriteLine("Adding objects.")
-        Dim point As Object = New Zf7r6T9("Sphere", _renderContext.N.Origin, _renderContext.N.Up, Color.Red)
+        Dim point As Object = New Zf7r6T9("Sphere", _renderContext.Vectors.Origin, _renderContext.Vectors.Up, Color.Red)
         _objects.Add(TryCast(point, Zf7r6T9))
         Dim etc As Object = New Object()
         _objects.Add(TryCast(etc, Zf7r6T9))
@@ -43,7 +43,7 @@ Public Class Ci76Wcy
         Console.WriteLine("Adding lights.")
         Dim etc As Object = New Object()
         _lights.Add(CType(etc, Pt0o5X3))
-        Dim point As Object = New Pt0o5X3(_renderContext.N.Origin, Color.Gray, 0.2F)
+        Dim point As Object = New Pt0o5X3(_renderContext.Vectors.Origin, Color.Gray, 0.2F)
         _lights.Add(CType(point, Pt0o5X3))
     End Sub
     ''' <summary>
@@ -68,17 +68,17 @@ Public Class Ci76Wcy
     End Sub
     Private Sub Render()
         Console.WriteLine("Rendering.")
-        ' Each iteration owns one row y and writes only G(x, y) for that row, so no two iterations
+        ' Each iteration owns one row y and writes only Pixels(x, y) for that row, so no two iterations
         ' ever write the same element.
         Parallel.For(0, Height, Sub(y As Integer)
                                     For x As Integer = 0 To Width - 1
                                         Dim pixel As Color = TracePixel(x, y)
-                                        _renderContext.G(x, y) = pixel
+                                        _renderContext.Pixels(x, y) = pixel
                                     Next
                                 End Sub)
     End Sub
     Private Function TracePixel(x As Integer, y As Integer) As Color
-        Dim ray As Object = CreateRay(_renderContext.N.Origin, x, y)
+        Dim ray As Object = CreateRay(_renderContext.Vectors.Origin, x, y)
         Dim hit As Object = FindNearestHit(CType(ray, t0R3Kny))
 
         ' A miss shades the pixel black.
@@ -92,7 +92,7 @@ Public Class Ci76Wcy
     Private Function FindNearestHit(args As t0R3Kny) As n0P8MrG
         ' The search starts as a miss at Single.MaxValue, so the first real hit always replaces
         ' it, and an empty object list yields a miss.
-        Dim hitRec As Object = New n0P8MrG(False, Nothing, Single.MaxValue, _renderContext.N.Origin)
+        Dim hitRec As Object = New n0P8MrG(False, Nothing, Single.MaxValue, _renderContext.Vectors.Origin)
 
         For Each point As Object In _objects
             Dim eee As Object = CType(TryCast(point, Zf7r6T9).g8B7Kik()(args), n0P8MrG)
@@ -113,7 +113,7 @@ Public Class Ci76Wcy
         For Each point As Pt0o5X3 In _lights
             ' Negative values are clamped to zero, so a surface facing away from a light gets
             ' nothing from it.
-            Dim orientation As Single = Math.Max(_renderContext.N.Dot(a.v, direction), 0F)
+            Dim orientation As Single = Math.Max(_renderContext.Vectors.Dot(a.v, direction), 0F)
             lightColor = MultiplyColors(point.j, a.G.J.B, orientation)
             envColor = AddColors(envColor, lightColor)
         Next
@@ -141,12 +141,12 @@ Public Class Ci76Wcy
 
             For x As Integer = 0 To Width - 1
 
-                Dim pixel As Color = _renderContext.G(x, y)
+                Dim pixel As Color = _renderContext.Pixels(x, y)
 
                 ' GetBrightness is HSL lightness, (max + min) / 2 / 255, so only near-white pixels
                 ' pass. For example, (250, 240, 235) is boosted to (255, 255, 255).
                 If pixel.GetBrightness() > 0.9 Then
-                    _renderContext.G(x, y) = ScaleColor(pixel, 1.5F)
+                    _renderContext.Pixels(x, y) = ScaleColor(pixel, 1.5F)
                 End If
             Next
 
@@ -212,7 +212,7 @@ Public Class Ci76Wcy
                                ' A fresh buffer is allocated on every pass, even when the size did
                                ' not change, so the previous frame's pixels are discarded every
                                ' five seconds.
-                               _renderContext.G = New Color(Width, Height) {}
+                               _renderContext.Pixels = New Color(Width, Height) {}
                                Thread.Sleep(5000)
                            End While
                        End Sub)
@@ -223,7 +223,7 @@ Public Class Ci76Wcy
         Dim envColor As Color = Color.Black
 
         For Each light As Pt0o5X3 In _lights
-            Dim dist As Single = _renderContext.N.Distance(light.b, a.N)
+            Dim dist As Single = _renderContext.Vectors.Distance(light.b, a.N)
             ' Distance attenuation 1 / (1 + 0.01d + 0.001d²) is 1 at d = 0. It falls to 1 / 1.2 ≈
             ' 0.83 at d = 10 and to 1 / 12 ≈ 0.083 at d = 100.
             Dim surface As Single = 1.0 / (1.0 + 0.01 * dist + 0.001 * dist * dist)
@@ -245,7 +245,7 @@ Public Class Ci76Wcy
     Private Function LightAmount(a As Zf7r6T9) As Single
         Dim lightLength As Single = 0F
         For Each light As Pt0o5X3 In _lights
-            Dim dist As Single = _renderContext.N.Distance(light.b, a.N)
+            Dim dist As Single = _renderContext.Vectors.Distance(light.b, a.N)
             ' The + 1 keeps the term finite at distance 0, where a light contributes exactly c. At
             ' d = 3 it contributes c / 10.
             lightLength += light.c / (dist * dist + 1)
@@ -264,7 +264,7 @@ Public Class Ci76Wcy
     Private Function ProcessParallel(a As List(Of Object)) As List(Of Object)
         ' Parallelism is capped at the processor count. Without AsOrdered, PLINQ does not keep the
         ' input order.
-        Dim result As Object = a.AsParallel().WithDegreeOfParallelism(_renderContext.i).Select(Function(item As Object) NewLiz(item)).ToList()
+        Dim result As Object = a.AsParallel().WithDegreeOfParallelism(_renderContext.Parallelism).Select(Function(item As Object) NewLiz(item)).ToList()
 
         Return TryCast(result, List(Of Object))
 
@@ -463,7 +463,7 @@ Public Class Ci76Wcy
     End Function
 
     Private Function ShadeSky(direction As Object, sunDirection As Object) As Color
-        Dim sun As Single = _renderContext.N.Dot(direction, sunDirection)
+        Dim sun As Single = _renderContext.Vectors.Dot(direction, sunDirection)
         Dim elevation As Single = Math.Max(0, direction.y)
 
         ' Elevation 0 gives DeepSkyBlue at the horizon and elevation 1 gives black straight up.
@@ -493,9 +493,9 @@ Public Class Ci76Wcy
     End Function
     Private Function TransformDirection(object2 As Object) As Object
 
-        Dim matrix As Object = _renderContext.N.Identity
+        Dim matrix As Object = _renderContext.Vectors.Identity
 
-        Return _renderContext.N.Multiply(matrix, object2)
+        Return _renderContext.Vectors.Multiply(matrix, object2)
 
     End Function
 
@@ -518,7 +518,7 @@ Public Class Ci76Wcy
 
             ' The first sample with depth below 1 supplies its colour from the current buffer.
             If depth < 1.0F Then
-                Return _renderContext.G(CInt(posX), CInt(posY))
+                Return _renderContext.Pixels(CInt(posX), CInt(posY))
             End If
         Next
 
@@ -608,7 +608,7 @@ Public Class Ci76Wcy
                 Dim density As Single = a(x, y)
                 ' A density of 10 or more gives full grey, and 5 gives a half blend.
                 Dim amount As Single = Math.Min(density * 0.1F, 1.0F)
-                Dim fogged As Color = LerpColor(_renderContext.G(x, y), Color.Gray, amount)
+                Dim fogged As Color = LerpColor(_renderContext.Pixels(x, y), Color.Gray, amount)
                 result(x, y) = fogged
             Next
         Next
@@ -649,7 +649,7 @@ Public Class Ci76Wcy
                 Dim angle As Single = a(x, y) * 10.0F
                 Dim sourceX As Single = CSng(x + Math.Sin(angle) * 2)
                 Dim sourceY As Single = CSng(y + Math.Cos(angle) * 2)
-                result(x, y) = SampleBilinear(_renderContext.G, sourceX, sourceY)
+                result(x, y) = SampleBilinear(_renderContext.Pixels, sourceX, sourceY)
             Next
         Next
 
@@ -809,7 +809,7 @@ Public Class Ci76Wcy
                 ' Int rounds down, so the texture index stays below its width and height.
                 Dim [resource] As Color = a.GetPixel(Int(texCoord.u * a.Width), Int(texCoord.y * a.Height))
                 ' The sprite colour gets weight 0.75 over the existing pixel.
-                _renderContext.G(x, y) = MixColors(_renderContext.G(x, y), [resource], 0.75F)
+                _renderContext.Pixels(x, y) = MixColors(_renderContext.Pixels(x, y), [resource], 0.75F)
             Next
 
         Next
@@ -829,7 +829,7 @@ Public Class Ci76Wcy
         Dim transform As Object = New Object()
 
         For Each point As Object In _objects
-            positions(TryCast(point, Zf7r6T9)) = _renderContext.N.Combine(transform, CType(point, Zf7r6T9).A.w)
+            positions(TryCast(point, Zf7r6T9)) = _renderContext.Vectors.Combine(transform, CType(point, Zf7r6T9).A.w)
         Next
 
         Return positions
@@ -876,7 +876,7 @@ Public Class Ci76Wcy
     End Function
 
     Private Function ComputeSeparation(position As Object, lines As List(Of Object), strength As Single) As Object
-        Dim point As Object = _renderContext.N.Origin
+        Dim point As Object = _renderContext.Vectors.Origin
         For Each line As Object In lines
             Dim difference = position - line
             point -= difference * strength
@@ -961,7 +961,7 @@ Public Class Ci76Wcy
 
     Private Sub AnimatePoints(points As List(Of Object), target As Object)
         For Each point As Object In points
-            Dim phase As Single = CSng(Math.Sin(_renderContext.N.Dot(point, target)) * 0.5)
+            Dim phase As Single = CSng(Math.Sin(_renderContext.Vectors.Dot(point, target)) * 0.5)
             Dim offset As Object = New Object()
             MovePoint(point, offset)
         Next
@@ -980,7 +980,7 @@ Public Class Ci76Wcy
         For y As Integer = 0 To a.GetLength(1) - 1
             For x As Integer = 0 To a.GetLength(0) - 1
                 Dim normal As Object = a(x, y)
-                Dim intensity As Single = Math.Max(0, _renderContext.N.Dot(normal, lightDirection))
+                Dim intensity As Single = Math.Max(0, _renderContext.Vectors.Dot(normal, lightDirection))
                 ' Intensity goes into alpha, so it must stay at or below 1 for FromArgb.
                 result(x, y) = Color.FromArgb(CInt(intensity * 255.0F), 255, 255, 255)
             Next

@@ -71,7 +71,7 @@ Partial Public Class ReportForm
         Dim result As Double
         Dim metrics As Dictionary(Of String, Double)
         Dim issues As List(Of Tuple(Of String, Integer, String))
-        Dim bonus As Double = s2DZp0(filePath)
+        Dim bonus As Double = CountCommentLines(filePath)
         Dim score As Double = 100.0
         score -= metrics("") * 1.5
         score -= issues.Count * 5
@@ -81,7 +81,7 @@ Partial Public Class ReportForm
         result = Math.Max(0, Math.Min(100, score))
         Return result
     End Function
-    Private Function s2DZp0(filePath As String) As Double
+    Private Function CountCommentLines(filePath As String) As Double
         ' One point for each comment line of the file.
         Return File.ReadLines(filePath).Count(Function(line) line.TrimStart().StartsWith("'"))
     End Function

@@ -12,7 +12,7 @@ Partial Public Class Ry1e4D
     Private Const tk As Integer = 10
     Private Const ts As Integer = 12
 
-    Private Function Rf3y0Z(filePath As String) As List(Of Tuple(Of String, Integer, String))
+    Private Function FindCodeSmells(filePath As String) As List(Of Tuple(Of String, Integer, String))
 
         Dim result = New List(Of Tuple(Of String, Integer, String))()
         Dim content As String = File.ReadAllText(filePath)
@@ -45,7 +45,7 @@ Partial Public Class Ry1e4D
 
     End Function
 
-    Private Sub Go57Ndn(stats As Dictionary(Of String, Double), outputFolder As String)
+    Private Sub WriteExtensionReport(stats As Dictionary(Of String, Double), outputFolder As String)
 
         Dim report As New StringBuilder
         report.AppendLine("Extensiones más usadas en el proyecto:")

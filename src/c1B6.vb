@@ -5,7 +5,7 @@ Public Class c1B6
     Private files As List(Of String)
     Private data As List(Of String)
     Private counter As Integer
-    Private translations As New m8JYy64.q9JTs1y.e2M8WyJ.d7L5Qsm.j5LDt0i()
+    Private translations As New m8JYy64.q9JTs1y.e2M8WyJ.d7L5Qsm.TranslationTable()
 
     Public Sub New()
         ' A fresh dictionary with the default comparer, so keys match by exact, case-sensitive

@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class q9JTs1y
                 Friend A As String
             End Class
 
-            Friend NotInheritable Class j5LDt0i
+            Friend NotInheritable Class TranslationTable
                 Friend J As Dictionary(Of String, String)
             End Class
 
@@ -19,10 +19,10 @@ Partial Friend NotInheritable Class q9JTs1y
                 Friend o As Boolean
             End Class
 
-            Friend NotInheritable Class Ld82ZtM
-                Friend G As Color(,)
-                Friend [i] As Integer
-                Friend N As Object
+            Friend NotInheritable Class RenderContext
+                Friend Pixels As Color(,)
+                Friend Parallelism As Integer
+                Friend Vectors As Object
             End Class
 
             ''' <summary>
