@@ -24,7 +24,7 @@ Partial Public Class o2Q5JrR
         ElseIf (coverage(b).Lines.Count = 0) Then
             GetWordRatio = 0
         Else
-            GetWordRatio = TryCast(coverage(b), FileCoverage).CoveredLines.Count / coverage(b).Lines.Count
+            GetWordRatio = coverage(b).CoveredLines.Count / coverage(b).Lines.Count
         End If
     End Function
 
@@ -71,9 +71,8 @@ Partial Public Class o2Q5JrR
             Dim num2 As Integer = CInt(chartWidth / CDbl(wordsByFile.Count + 1))
             Dim num3 As Integer = 10
             For Each entry As KeyValuePair(Of String, List(Of StopWord)) In wordsByFile
-                Dim obj As Object = entry.Value
-                Dim obj2 As Object = TryCast(obj, List(Of StopWord)).Where(Function(word) word.IsProcessed).Count()
-                Dim count As Integer = TryCast(obj, List(Of StopWord)).Count
+                Dim obj2 As Object = entry.Value.Where(Function(word) word.IsProcessed).Count()
+                Dim count As Integer = entry.Value.Count
                 Dim obj3 As Object = If(count > 0, obj2 / count, 0)
                 Dim num4 As Integer = CInt(obj3 * num)
                 gfx.FillRectangle(Brushes.Purple, num3, state.ChartHeight - num4, num2 - 5, num4)

@@ -134,7 +134,6 @@ Partial Public Class p6RGb9t
         ' hold the empty-prefix row and column.
         Dim distance As Integer(,) = New Integer(sourceLength, targetLength) {}
 
-        ' Step 2
         For row As Integer = 0 To sourceLength
             distance(row, 0) = row
         Next
@@ -143,13 +142,10 @@ Partial Public Class p6RGb9t
             distance(0, col) = col
         Next
 
-        ' Step 3
         For row As Integer = 1 To sourceLength
 
-            ' Step 4
             For col As Integer = 1 To targetLength
 
-                ' Step 5
                 Dim cost As Integer
 
                 ' The comparison is case-sensitive, so callers lowercase both strings first.
@@ -159,7 +155,6 @@ Partial Public Class p6RGb9t
                     cost = 1
                 End If
 
-                ' Step 6
                 distance(row, col) = Math.Min(Math.Min(distance(row - 1, col) + 1,
                     distance(row, col - 1) + 1),
                         distance(row - 1, col - 1) + cost)
