@@ -125,8 +125,8 @@ Partial Public Class o2Q5JrR
         weights.Clear()
         regions.Clear()
         state.ResultsListBox.Items.Clear()
-        ' The new bitmap takes the current chartWidth by state.ChartHeight size so that the charts fit. patterns and templates are
-        ' kept across resets.
+        ' The new bitmap takes the current chartWidth by state.ChartHeight size so that the charts
+        ' fit. patterns and templates are kept across resets.
         If chartBitmap IsNot Nothing Then chartBitmap.Dispose()
         chartBitmap = New Bitmap(chartWidth, state.ChartHeight)
         chartPictureBox.Image = chartBitmap
